@@ -1,0 +1,35 @@
+Public Class Company_Master_Model
+    Public Property Company_Logo As Byte()
+    Public Property Comp_Name As String
+    Public Property Group_Name As String
+    Public Property Address1 As String
+    Public Property Address2 As String
+    Public Property Country_Id As Integer
+    Public Property State_Id As Integer
+    Public Property City_Id As Integer
+    Public Property Pin_No As String
+    Public Property Mobile_No As String
+    Public Property Phone_No As String
+    Public Property Email As String
+    Public Property Website As String
+    Public Property GST_TIN_NO As String
+    Public Property PAN_No As String
+    Public Property TAN_No As String
+    Public Property IECCODE As String
+    Public Property SWIFTCODE As String
+    Public Property Active As Boolean
+    Public Property AddharNo As String
+    Public Property Acc_BankName As String
+    Public Property Acc_Bank_Branch As String
+    Public Property Acc_ACNo As String
+    Public Property Acc_IFSC As String
+    Public Property EwayId As String
+    Public Property EwayPass As String
+    Public Property GstrId As String
+    Public Property GstrPass As String
+    Public Property BusinessType As String
+    Public Property Comp_Code As String
+    Public Property GSTActive As Boolean
+    Public Property GSTDATE As Date
+    Public Property Comp_Id As Integer
+End Class

@@ -1,0 +1,37 @@
+Public Class M_Item_Model
+    Public Property _Dt_Detail As DataTable
+    Public Property Item_Name As String
+    Public Property Item_Code As String
+    Public Property Item_Group_Id As Integer
+    Public Property Item_Group_Id1 As Integer
+    Public Property Item_Group_Id2 As Integer
+    Public Property Item_Group_Id3 As Integer
+    Public Property Unit_Id As Integer
+    Public Property Gst As Double
+    Public Property CESS As Double
+    Public Property HSN_No As String
+    Public Property Opn_Bal As Double
+    Public Property Opn_Bal1 As Double
+    Public Property Unit_Id1 As Integer
+    Public Property Opn_Rate As Double
+    Public Property Rate_Formula As String
+    Public Property Rate_Per As String
+    Public Property Purchase_Rate As Double
+    Public Property MRP As Double
+    Public Property Sale_Rate As Double
+    Public Property Minimum_Level As Double
+    Public Property Maximum_Level As Double
+    Public Property Sale_Purchase As Integer
+    Public Property Packing As String
+    Public Property Remarks As String
+    Public Property Remarks1 As String
+    Public Property Remarks2 As String
+    Public Property Remarks3 As String
+    Public Property Batch_Id As Integer
+    Public Property UQC As String
+    Public Property Item_Type As Integer
+    Public Property Sale_Gross_Rate As Double
+    Public Property Cut As Double
+    Public Property Is_Active As Boolean
+    Public Property Item_Id As Integer
+End Class
