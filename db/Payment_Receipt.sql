@@ -1,0 +1,12 @@
+-- Vouchers (Payment_Receipt.Insert): V_id the id, TRANVNO the voucher number (V_NO); COMPCODE, YEARID, CBY from
+-- the session, MBY from Update.
+CREATE TABLE M_Ledger (
+  V_id INT AUTO_INCREMENT PRIMARY KEY, PayRecType VARCHAR(10), EDATE DATETIME, BOOKVNO INT, CashBankCode INT, ACCODE INT,
+  AMOUNT DECIMAL(18,2), TDSP DECIMAL(18,3), TDS DECIMAL(18,2), SGSTP DECIMAL(18,3), SGST DECIMAL(18,2),
+  CGSTP DECIMAL(18,3), CGST DECIMAL(18,2), IGSTP DECIMAL(18,3), IGST DECIMAL(18,2), RCM TINYINT(1),
+  ChequeNo VARCHAR(50), BankName VARCHAR(200), Remark1 VARCHAR(500), Remark2 VARCHAR(500), Remark3 VARCHAR(500),
+  TRANVNO INT, COMPCODE INT, YEARID INT, CBY INT, MBY INT);
+-- Bills a voucher settles (D_Ledger.V_id = M_Ledger.V_id). _Dt_Detail columns in order:
+-- BILLVNO (M_Trans.VNO of the bill, 0 for an opening bill), BILLNO, AMOUNT.
+CREATE TABLE D_Ledger (
+  DL_Id INT AUTO_INCREMENT PRIMARY KEY, V_id INT, BILLVNO INT, BILLNO VARCHAR(50), AMOUNT DECIMAL(18,2));
