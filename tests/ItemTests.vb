@@ -5,10 +5,6 @@ Public Class ItemTests
         CommonDAL.gCompId = 6001 : CommonDAL.gYearId = 1 : CommonDAL.gLogId = 1
     End Sub
 
-    Friend Shared Function Q(sql As String, ParamArray p() As SqlParameter) As DataTable
-        Return SqlHelper.ExecuteDataset(SqlHelper.GetConnection, CommandType.Text, sql, p).Tables(0)
-    End Function
-
     Private Shared Function Rates(ParamArray r() As Object) As DataTable
         Dim dt As New DataTable()
         dt.Columns.Add("From_Date", GetType(Date)) : dt.Columns.Add("Gst", GetType(Decimal)) : dt.Columns.Add("CESS", GetType(Decimal))
@@ -29,7 +25,7 @@ Public Class ItemTests
             New SqlParameter("@r", rate), New SqlParameter("@m", remark)}
         SqlHelper.ExecuteNonQuery(SqlHelper.GetConnection, CommandType.Text, "INSERT INTO M_Trans (`INOUT`, BOOKVNO, ACCODE, COMPCODE, YEARID) VALUES (@io, 6001, 6001, 6001, 1)", p)
         SqlHelper.ExecuteNonQuery(SqlHelper.GetConnection, CommandType.Text, "INSERT INTO D_Trans (TRANVNO, QUALVNO, QTY, RATE, REMARK1) SELECT MAX(VNO), @i, @q, @r, @m FROM M_Trans WHERE COMPCODE = 6001", p)
-        Return CInt(Q("SELECT MAX(D_VNO) FROM D_Trans").Rows(0)(0))
+        Return CInt(CommonTests.Query("SELECT MAX(D_VNO) FROM D_Trans").Rows(0)(0))
     End Function
 
     <Fact>
@@ -41,12 +37,12 @@ Public Class ItemTests
         m.Item_Id = id : m.Item_Name = "J" & Tag : m._Dt_Detail = Rates(#7/1/2017#, 5D, #1/1/2022#, 12D)
         Assert.Equal(id, CInt(New M_Item().Update(m)))
         Assert.Equal("J" & Tag, M_Item.GetDataTable(" AND M_Item.Item_Id=" & id).Rows(0)("Item_Name"))
-        Assert.Equal(2L, Q("SELECT COUNT(*) FROM M_Item_GST WHERE Item_Id=@i", New SqlParameter("@i", id)).Rows(0)(0))
+        Assert.Equal(2L, CommonTests.Query("SELECT COUNT(*) FROM M_Item_GST WHERE Item_Id=@i", New SqlParameter("@i", id)).Rows(0)(0))
         CommonDAL.gCompId = 6002
         Assert.Equal(0, M_Item.GetDataTable(" AND M_Item.Item_Id=" & id).Rows.Count)
         Assert.Equal(1, M_Item.Delete(id))
         Assert.Equal(0, M_Item.Delete(id))
-        Assert.Equal(0L, Q("SELECT COUNT(*) FROM M_Item_GST WHERE Item_Id=@i", New SqlParameter("@i", id)).Rows(0)(0))
+        Assert.Equal(0L, CommonTests.Query("SELECT COUNT(*) FROM M_Item_GST WHERE Item_Id=@i", New SqlParameter("@i", id)).Rows(0)(0))
     End Sub
 
     <Fact>

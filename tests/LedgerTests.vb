@@ -74,7 +74,7 @@ Public Class LedgerTests
         Dim total As Decimal = Balance(gone) + Balance(kept)
         Assert.Equal(1, Acc_Ledger_Master.Acc_Ledger_Master_MERGE(gone, kept))
         Dim p As New SqlParameter("@a", gone)
-        Assert.Equal(0L, ItemTests.Q("SELECT (SELECT COUNT(*) FROM M_Trans WHERE @a IN (ACCODE, BROKACCODE1)) + (SELECT COUNT(*) FROM M_Ledger WHERE ACCODE=@a) + (SELECT COUNT(*) FROM Acc_Ledger_Master WHERE Account_id=@a)", p).Rows(0)(0))
+        Assert.Equal(0L, CommonTests.Query("SELECT (SELECT COUNT(*) FROM M_Trans WHERE @a IN (ACCODE, BROKACCODE1)) + (SELECT COUNT(*) FROM M_Ledger WHERE ACCODE=@a) + (SELECT COUNT(*) FROM Acc_Ledger_Master WHERE Account_id=@a)", p).Rows(0)(0))
         Assert.Equal(total, Balance(kept))
     End Sub
 
