@@ -39,6 +39,16 @@ CREATE TABLE Book_Setting (
 CREATE TABLE Book_Design (
   Id INT AUTO_INCREMENT PRIMARY KEY, BOOKVNO INT, Column_Name VARCHAR(100), Caption VARCHAR(100), Visible TINYINT(1),
   Width INT, Col_Order INT);
+-- Barcode labels (Insert_BARCODEDETAIL), one row per barcode and company. _Dt_Detail columns in order: BARCODE,
+-- QUALVNO, COLOVNO, DESIGNVNO, SIZEVNO, QTY, RATE.
+CREATE TABLE Barcode_Detail (
+  Id INT AUTO_INCREMENT PRIMARY KEY, BARCODE VARCHAR(50), QUALVNO INT, COLOVNO INT, DESIGNVNO INT, SIZEVNO INT,
+  QTY DECIMAL(18,3), RATE DECIMAL(18,3), COMPCODE INT, YEARID INT);
+-- Changes made to transactions (UpdateModifyRegister). _Dt_Detail columns in order: VNO, ModType (EDIT, DELETE, ...),
+-- USERID, MDATE, REMARK.
+CREATE TABLE Modify_Register (
+  Id INT AUTO_INCREMENT PRIMARY KEY, COMPCODE INT, VNO INT, ModType VARCHAR(20), USERID INT, MDATE DATETIME,
+  REMARK VARCHAR(500));
 
 DELIMITER $$
 -- Writes a transaction's lines and quantities anew; a line keeps its D_VNO by SRNO, so lines against it stay linked.
@@ -173,5 +183,241 @@ BEGIN
   CALL M_Trans_Sel('SELECT * FROM MailConfiguration', p_dtmail, '');
   CALL M_Trans_Sel('SELECT * FROM Book_Design', p_GlbBookDesign, ' ORDER BY BOOKVNO, Col_Order');
   CALL M_Trans_Sel('SELECT * FROM M_Trans', p_dtlastrecord, ' ORDER BY VNO DESC LIMIT 1');
+END$$
+
+-- OutColumn other than '0' adds OUTAMT, the bill's amount less what vouchers settled.
+CREATE PROCEDURE M_Trans_GetData(p_SearchParam TEXT, p_OutColumn VARCHAR(10))
+BEGIN
+  CALL M_Trans_Sel(CONCAT('SELECT M_Trans.*, Acc_Ledger_Master.Account_Name', IF(IFNULL(p_OutColumn, '0') = '0', '',
+    ', M_Trans.NETAMT - IFNULL((SELECT SUM(AMOUNT) FROM D_Ledger WHERE BILLVNO = M_Trans.VNO), 0) AS OUTAMT'),
+    ' FROM M_Trans LEFT JOIN Acc_Ledger_Master ON Acc_Ledger_Master.Account_id = M_Trans.ACCODE'),
+    p_SearchParam, ' ORDER BY M_Trans.EDATE, M_Trans.VNO');
+END$$
+
+-- Headers WHERE <SearchParam>; lines and their quantities WHERE <SearchParamDtl> (over D_Trans).
+CREATE PROCEDURE M_Trans_GetDataMasterDetail(p_SearchParam TEXT, p_SearchParamDtl TEXT)
+BEGIN
+  CALL M_Trans_GetData(p_SearchParam, '0');
+  CALL M_Trans_Sel('SELECT D_Trans.*, M_Item.Item_Name FROM D_Trans LEFT JOIN M_Item ON M_Item.Item_Id = D_Trans.QUALVNO',
+    p_SearchParamDtl, ' ORDER BY D_Trans.TRANVNO, D_Trans.SRNO');
+  CALL M_Trans_Sel('SELECT D_Trans_Qnty.* FROM D_Trans_Qnty JOIN D_Trans ON D_Trans.TRANVNO = D_Trans_Qnty.TRANVNO
+    AND D_Trans.SRNO = D_Trans_Qnty.SRNO', p_SearchParamDtl, ' ORDER BY D_Trans_Qnty.TRANVNO, D_Trans_Qnty.SRNO, TAKANO');
+END$$
+
+CREATE PROCEDURE M_Trans_GetData_Detail(p_CompId INT, p_YearId INT, p_BVNO INT)
+BEGIN
+  SELECT m.VNO, m.BILLNO, m.EDATE, m.ACCODE, d.*, i.Item_Name FROM D_Trans d JOIN M_Trans m ON m.VNO = d.TRANVNO
+  LEFT JOIN M_Item i ON i.Item_Id = d.QUALVNO
+  WHERE m.COMPCODE = p_CompId AND m.YEARID = p_YearId AND m.BOOKVNO = p_BVNO ORDER BY m.VNO, d.SRNO;
+END$$
+
+-- TL 'L': voucher V_id = VNO and its bills; otherwise transaction VNO, its lines and quantities.
+CREATE PROCEDURE GetVoucherDetail(p_VNO INT, p_TL VARCHAR(10))
+BEGIN
+  IF p_TL = 'L' THEN
+    SELECT * FROM M_Ledger WHERE V_id = p_VNO;
+    SELECT * FROM D_Ledger WHERE V_id = p_VNO;
+  ELSE
+    SELECT * FROM M_Trans WHERE VNO = p_VNO;
+    SELECT * FROM D_Trans WHERE TRANVNO = p_VNO ORDER BY SRNO;
+    SELECT * FROM D_Trans_Qnty WHERE TRANVNO = p_VNO ORDER BY SRNO, TAKANO;
+  END IF;
+END$$
+
+CREATE PROCEDURE Get_VoucherNo(p_CompId INT, p_YearId INT, p_BVNO VARCHAR(20), p_Prefix VARCHAR(20))
+BEGIN
+  SELECT IFNULL(MAX(BillNoSeries), 0) + 1 AS VoucherNo FROM M_Trans
+  WHERE COMPCODE = p_CompId AND YEARID = p_YearId AND BOOKVNO = p_BVNO AND IFNULL(BillNoPrefix, '') = IFNULL(p_Prefix, '');
+END$$
+
+-- In use: a line of another transaction is against one of its lines, or a voucher settles it.
+CREATE PROCEDURE VNO_INUSE(INOUT p_RetVal BIGINT, p_VNO INT)
+BEGIN
+  SET p_RetVal = EXISTS (SELECT 1 FROM D_Trans d JOIN D_Trans s ON s.D_VNO = d.AGDVNO WHERE s.TRANVNO = p_VNO
+      AND d.TRANVNO <> p_VNO) OR EXISTS (SELECT 1 FROM D_Ledger WHERE BILLVNO = p_VNO);
+END$$
+
+-- The number of other transactions with the bill number in the book, company and year (0: free).
+CREATE PROCEDURE M_Trans_INVNOCHECK(INOUT p_RetVal BIGINT, p_VNO INT, p_BOOKVNO INT, p_ACCODE INT, p_BILLNO VARCHAR(50),
+  p_COMPCODE INT, p_YEARID INT, p_BillNoSeries INT, p_BillNoPrefix VARCHAR(20))
+BEGIN
+  SELECT COUNT(*) INTO p_RetVal FROM M_Trans WHERE BOOKVNO = p_BOOKVNO AND COMPCODE = p_COMPCODE AND YEARID = p_YEARID
+    AND BILLNO = p_BILLNO AND IFNULL(BillNoPrefix, '') = IFNULL(p_BillNoPrefix, '') AND VNO <> IFNULL(p_VNO, 0);
+END$$
+
+-- Blocked: the entry date is on or before the party's lock date.
+CREATE PROCEDURE GetPartyIsBlocked(p_Edate DATETIME, p_Accode INT)
+BEGIN
+  SELECT IFNULL(p_Edate <= AccLockDate, 0) FROM Acc_Ledger_Master WHERE Account_id = p_Accode;
+END$$
+
+CREATE PROCEDURE Update_ModifyRegister(INOUT p_RetVal BIGINT, p_Dt_Detail LONGTEXT, p_CompId INT)
+BEGIN
+  INSERT INTO Modify_Register (COMPCODE, VNO, ModType, USERID, MDATE, REMARK) SELECT p_CompId, j.*
+  FROM JSON_TABLE(IFNULL(p_Dt_Detail, '[]'), '$[*]' COLUMNS (VNO INT PATH '$[0]', ModType VARCHAR(20) PATH '$[1]',
+    USERID INT PATH '$[2]', MDATE DATETIME PATH '$[3]', REMARK VARCHAR(500) PATH '$[4]')) j;
+  SET p_RetVal = ROW_COUNT();
+END$$
+
+-- Lines not yet brought in: no line of another entry is against them (AGDVNO).
+CREATE PROCEDURE M_Trans_Get_AgainstChln_MasterData(p_BOOKVNO INT, p_CompId INT)
+BEGIN
+  SELECT m.*, a.Account_Name FROM M_Trans m LEFT JOIN Acc_Ledger_Master a ON a.Account_id = m.ACCODE
+  WHERE m.BOOKVNO = p_BOOKVNO AND m.COMPCODE = p_CompId AND EXISTS (SELECT 1 FROM D_Trans d WHERE d.TRANVNO = m.VNO
+    AND NOT EXISTS (SELECT 1 FROM D_Trans b WHERE b.AGDVNO = d.D_VNO)) ORDER BY m.EDATE, m.VNO;
+END$$
+
+-- Orders of the party with quantity pending: ordered less what lines in books of type CBOOKType (other than entry VNO)
+-- brought in against each line.
+CREATE PROCEDURE M_Trans_Get_AgainstOrd_MasterData(p_BOOKVNO INT, p_CompId INT, p_ACCODE INT, p_VNO INT,
+  p_CBOOKType VARCHAR(30))
+BEGIN
+  SELECT m.*, a.Account_Name, SUM(p.PENDQTY) AS PENDQTY FROM M_Trans m
+  JOIN (SELECT d.TRANVNO, GREATEST(d.QTY - IFNULL((SELECT SUM(b.QTY) FROM D_Trans b JOIN M_Trans bm ON bm.VNO = b.TRANVNO
+      JOIN Book_Setting bs ON bs.BOOKVNO = bm.BOOKVNO WHERE b.AGDVNO = d.D_VNO AND bm.VNO <> IFNULL(p_VNO, 0)
+      AND bs.Book_Type = p_CBOOKType), 0), 0) AS PENDQTY FROM D_Trans d) p ON p.TRANVNO = m.VNO
+  LEFT JOIN Acc_Ledger_Master a ON a.Account_id = m.ACCODE
+  WHERE m.BOOKVNO = p_BOOKVNO AND m.COMPCODE = p_CompId AND m.ACCODE = p_ACCODE
+  GROUP BY m.VNO HAVING PENDQTY > 0 ORDER BY m.EDATE, m.VNO;
+END$$
+
+-- The party's bill lines in book BOOKVNO with quantity pending (less what lines of book CBOOKVNO, other than entry Vno,
+-- brought in against them), then their quantities; a D_VNO, QUALVNO or COLOVNO of 0 matches any.
+CREATE PROCEDURE M_Trans_Get_AgainstBillNo(p_BOOKVNO INT, p_CompId INT, p_partyId INT, p_D_VNO INT, p_Vno INT,
+  p_CBOOKVNO INT, p_QUALVNO INT, p_COLOVNO INT)
+BEGIN
+  DROP TEMPORARY TABLE IF EXISTS M_Trans_Ag;
+  CREATE TEMPORARY TABLE M_Trans_Ag SELECT m.VNO, m.BILLNO, m.EDATE, m.ACCODE, d.*, d.QTY - IFNULL((SELECT SUM(b.QTY)
+      FROM D_Trans b JOIN M_Trans bm ON bm.VNO = b.TRANVNO WHERE b.AGDVNO = d.D_VNO AND bm.BOOKVNO = p_CBOOKVNO
+      AND bm.VNO <> IFNULL(p_Vno, 0)), 0) AS PENDQTY
+    FROM D_Trans d JOIN M_Trans m ON m.VNO = d.TRANVNO
+    WHERE m.BOOKVNO = p_BOOKVNO AND m.COMPCODE = p_CompId AND m.ACCODE = p_partyId AND p_D_VNO IN (0, d.D_VNO)
+      AND p_QUALVNO IN (0, d.QUALVNO) AND p_COLOVNO IN (0, d.COLOVNO);
+  DELETE FROM M_Trans_Ag WHERE PENDQTY <= 0;
+  SELECT * FROM M_Trans_Ag ORDER BY EDATE, VNO, SRNO;
+  SELECT q.* FROM D_Trans_Qnty q JOIN M_Trans_Ag g ON g.VNO = q.TRANVNO AND g.SRNO = q.SRNO ORDER BY q.TRANVNO, q.SRNO, q.TAKANO;
+  DROP TEMPORARY TABLE M_Trans_Ag;
+END$$
+
+-- 'Y' when the book's against book is a challan book, 'N' otherwise; no row for a book without one.
+CREATE PROCEDURE Get_agnstbIsChlnType(p_BOOKVNO INT)
+BEGIN
+  SELECT IF(a.Book_Type LIKE '%CHALLAN%', 'Y', 'N') FROM Book_Setting b JOIN Book_Setting a ON a.BOOKVNO = b.AGBOOKVNO
+  WHERE b.BOOKVNO = p_BOOKVNO;
+END$$
+
+CREATE PROCEDURE GetBook_Setting(p_SearchParam TEXT)
+BEGIN
+  CALL M_Trans_Sel('SELECT * FROM Book_Setting', p_SearchParam, ' ORDER BY BOOKVNO');
+END$$
+
+CREATE PROCEDURE GetBook_Design_Setting(p_SearchParam TEXT)
+BEGIN
+  CALL M_Trans_Sel('SELECT * FROM Book_Design', p_SearchParam, ' ORDER BY BOOKVNO, Col_Order');
+END$$
+
+-- Saves the design of each book in the table anew.
+CREATE PROCEDURE M_Book_Design_Insert(INOUT p_RetVal BIGINT, p_Dt_Detail LONGTEXT)
+BEGIN
+  DELETE FROM Book_Design WHERE BOOKVNO IN (SELECT BOOKVNO FROM JSON_TABLE(IFNULL(p_Dt_Detail, '[]'), '$[*]'
+    COLUMNS (BOOKVNO INT PATH '$[0]')) j);
+  INSERT INTO Book_Design (BOOKVNO, Column_Name, Caption, Visible, Width, Col_Order) SELECT j.*
+  FROM JSON_TABLE(IFNULL(p_Dt_Detail, '[]'), '$[*]' COLUMNS (BOOKVNO INT PATH '$[0]', Column_Name VARCHAR(100) PATH '$[1]',
+    Caption VARCHAR(100) PATH '$[2]', Visible TINYINT(1) PATH '$[3]', Width INT PATH '$[4]', Col_Order INT PATH '$[5]')) j;
+  SET p_RetVal = ROW_COUNT();
+END$$
+
+-- The highest taka number of the quality in the book, company and year (0 before the first).
+CREATE PROCEDURE GET_MaxTakaNo(p_COMPID INT, p_YearId INT, p_BVNO INT, p_QUALVNO INT)
+BEGIN
+  SELECT IFNULL(MAX(q.TAKANO), 0) AS MaxTakaNo FROM D_Trans_Qnty q
+  JOIN D_Trans d ON d.TRANVNO = q.TRANVNO AND d.SRNO = q.SRNO JOIN M_Trans m ON m.VNO = q.TRANVNO
+  WHERE m.COMPCODE = p_COMPID AND m.YEARID = p_YearId AND m.BOOKVNO = p_BVNO AND d.QUALVNO = p_QUALVNO;
+END$$
+
+CREATE PROCEDURE GET_ExistingTakaNo(p_COMPID INT, p_YearId INT, p_BVNO INT)
+BEGIN
+  SELECT q.TAKANO, d.QUALVNO, m.VNO, m.BILLNO FROM D_Trans_Qnty q
+  JOIN D_Trans d ON d.TRANVNO = q.TRANVNO AND d.SRNO = q.SRNO JOIN M_Trans m ON m.VNO = q.TRANVNO
+  WHERE m.COMPCODE = p_COMPID AND m.YEARID = p_YearId AND m.BOOKVNO = p_BVNO ORDER BY q.TAKANO;
+END$$
+
+CREATE PROCEDURE Insert_BARCODEDETAIL(INOUT p_RetVal BIGINT, p_Dt_Detail LONGTEXT, p_CompID INT, p_YEARID INT)
+BEGIN
+  DROP TEMPORARY TABLE IF EXISTS M_Trans_Bc;
+  CREATE TEMPORARY TABLE M_Trans_Bc SELECT j.* FROM JSON_TABLE(IFNULL(p_Dt_Detail, '[]'), '$[*]' COLUMNS (
+    BARCODE VARCHAR(50) PATH '$[0]', QUALVNO INT PATH '$[1]', COLOVNO INT PATH '$[2]', DESIGNVNO INT PATH '$[3]',
+    SIZEVNO INT PATH '$[4]', QTY DECIMAL(18,3) PATH '$[5]', RATE DECIMAL(18,3) PATH '$[6]')) j;
+  DELETE FROM Barcode_Detail WHERE COMPCODE = p_CompID AND BARCODE IN (SELECT BARCODE FROM M_Trans_Bc);
+  INSERT INTO Barcode_Detail (BARCODE, QUALVNO, COLOVNO, DESIGNVNO, SIZEVNO, QTY, RATE, COMPCODE, YEARID)
+  SELECT b.*, p_CompID, p_YEARID FROM M_Trans_Bc b;
+  SET p_RetVal = ROW_COUNT();
+  DROP TEMPORARY TABLE M_Trans_Bc;
+END$$
+
+-- Barcodes WHERE <SearchParam>, the first topRecord of them ('' all), with the item's GST rate in force on GstDate
+-- (the item's own rate where none is dated) and whether party ACCODE is in the state.
+CREATE PROCEDURE Get_BarcodeDetail(p_SearchParam TEXT, p_topRecord VARCHAR(20), p_ACCODE VARCHAR(20), p_GstDate VARCHAR(30))
+BEGIN
+  SET @M_Trans_q = CONCAT('SELECT Barcode_Detail.*, M_Item.Item_Name, M_Item.HSN_No, IFNULL((SELECT g.Gst FROM M_Item_GST g
+    WHERE g.Item_Id = Barcode_Detail.QUALVNO AND g.From_Date <= ? ORDER BY g.From_Date DESC LIMIT 1), M_Item.Gst) AS GSTP,
+    (SELECT InState FROM Acc_Ledger_Master WHERE Account_id = ?) AS InState
+    FROM Barcode_Detail LEFT JOIN M_Item ON M_Item.Item_Id = Barcode_Detail.QUALVNO WHERE 1=1 ',
+    IFNULL(p_SearchParam, ''), ' ORDER BY Barcode_Detail.Id LIMIT ?');
+  SET @M_Trans_d = CAST(p_GstDate AS DATETIME), @M_Trans_a = p_ACCODE,
+    @M_Trans_n = IF(IFNULL(p_topRecord, '') = '', 2147483647, CAST(p_topRecord AS UNSIGNED));
+  PREPARE s FROM @M_Trans_q; EXECUTE s USING @M_Trans_d, @M_Trans_a, @M_Trans_n; DEALLOCATE PREPARE s;
+END$$
+
+-- _Dt_Detail columns in order: VNO, ACCODE, BROKACCODE1, DUEDATE, TRNSACCODE, LRNO, REMARK1.
+CREATE PROCEDURE M_Trans_MultipleRecordUpdate(INOUT p_RetVal BIGINT, p_Dt_Detail LONGTEXT, p_COMPCODE INT)
+BEGIN
+  UPDATE M_Trans m JOIN JSON_TABLE(IFNULL(p_Dt_Detail, '[]'), '$[*]' COLUMNS (VNO INT PATH '$[0]', ACCODE INT PATH '$[1]',
+    BROKACCODE1 INT PATH '$[2]', DUEDATE DATETIME PATH '$[3]', TRNSACCODE INT PATH '$[4]', LRNO VARCHAR(50) PATH '$[5]',
+    REMARK1 VARCHAR(500) PATH '$[6]')) j ON j.VNO = m.VNO
+  SET m.ACCODE = j.ACCODE, m.BROKACCODE1 = j.BROKACCODE1, m.DUEDATE = j.DUEDATE, m.TRNSACCODE = j.TRNSACCODE,
+    m.LRNO = j.LRNO, m.REMARK1 = j.REMARK1
+  WHERE m.COMPCODE = p_COMPCODE;
+  SET p_RetVal = ROW_COUNT();
+END$$
+
+-- _Dt_Detail columns in order: D_VNO, QUALVNO, COLOVNO, DESIGNVNO, SIZEVNO, RATE, AMOUNT, REMARK1.
+CREATE PROCEDURE M_Trans_MultipleDetailRecordUpdate(INOUT p_RetVal BIGINT, p_Dt_Detail LONGTEXT, p_COMPCODE INT)
+BEGIN
+  UPDATE D_Trans d JOIN M_Trans m ON m.VNO = d.TRANVNO JOIN JSON_TABLE(IFNULL(p_Dt_Detail, '[]'), '$[*]' COLUMNS (
+    D_VNO INT PATH '$[0]', QUALVNO INT PATH '$[1]', COLOVNO INT PATH '$[2]', DESIGNVNO INT PATH '$[3]',
+    SIZEVNO INT PATH '$[4]', RATE DECIMAL(18,3) PATH '$[5]', AMOUNT DECIMAL(18,2) PATH '$[6]',
+    REMARK1 VARCHAR(200) PATH '$[7]')) j ON j.D_VNO = d.D_VNO
+  SET d.QUALVNO = j.QUALVNO, d.COLOVNO = j.COLOVNO, d.DESIGNVNO = j.DESIGNVNO, d.SIZEVNO = j.SIZEVNO, d.RATE = j.RATE,
+    d.AMOUNT = j.AMOUNT, d.REMARK1 = j.REMARK1
+  WHERE m.COMPCODE = p_COMPCODE;
+  SET p_RetVal = ROW_COUNT();
+END$$
+
+-- The transactions WHERE <SearchParam> with party, company, book and the printing user; their lines; their quantities.
+CREATE PROCEDURE GetTransactionPrint(p_SearchParam TEXT, p_USERID INT)
+BEGIN
+  DROP TEMPORARY TABLE IF EXISTS M_Trans_Prn;
+  CALL M_Trans_Sel('CREATE TEMPORARY TABLE M_Trans_Prn SELECT VNO FROM M_Trans', p_SearchParam, '');
+  SELECT m.*, a.Account_Name, a.Address1, a.Address2, a.GST_TIN_NO, a.Mobile_No, c.Comp_Name,
+    c.Address1 AS Comp_Address1, c.Address2 AS Comp_Address2, c.GST_TIN_NO AS Comp_GST_TIN_NO, b.Book_Name,
+    (SELECT Full_Name FROM M_Users WHERE UserID = p_USERID) AS PrintedBy
+  FROM M_Trans_Prn t JOIN M_Trans m ON m.VNO = t.VNO LEFT JOIN Acc_Ledger_Master a ON a.Account_id = m.ACCODE
+  LEFT JOIN Company_Master c ON c.Comp_Id = m.COMPCODE LEFT JOIN Book_Setting b ON b.BOOKVNO = m.BOOKVNO ORDER BY m.VNO;
+  SELECT d.*, i.Item_Name, i.HSN_No FROM M_Trans_Prn t JOIN D_Trans d ON d.TRANVNO = t.VNO
+  LEFT JOIN M_Item i ON i.Item_Id = d.QUALVNO ORDER BY d.TRANVNO, d.SRNO;
+  SELECT q.* FROM M_Trans_Prn t JOIN D_Trans_Qnty q ON q.TRANVNO = t.VNO ORDER BY q.TRANVNO, q.SRNO, q.TAKANO;
+  DROP TEMPORARY TABLE M_Trans_Prn;
+END$$
+
+-- Addresses for envelopes: companies WHERE <CompStr>, parties WHERE <PartyStr>, each with city and state names.
+CREATE PROCEDURE GetEvelopPrint(p_CompStr TEXT, p_PartyStr TEXT)
+BEGIN
+  CALL M_Trans_Sel('SELECT Company_Master.*, M_City.City_Name, M_State.State_Name FROM Company_Master
+    LEFT JOIN M_City ON M_City.City_Id = Company_Master.City_Id LEFT JOIN M_State ON M_State.State_Id = Company_Master.State_Id',
+    p_CompStr, ' ORDER BY Company_Master.Comp_Id');
+  CALL M_Trans_Sel('SELECT Acc_Ledger_Master.*, M_City.City_Name, M_State.State_Name FROM Acc_Ledger_Master
+    LEFT JOIN M_City ON M_City.City_Id = Acc_Ledger_Master.City_Id
+    LEFT JOIN M_State ON M_State.State_Id = Acc_Ledger_Master.State_Id', p_PartyStr, ' ORDER BY Acc_Ledger_Master.Account_Name');
 END$$
 DELIMITER ;
