@@ -30,3 +30,394 @@ CREATE TABLE D_Trans (
 -- _Dt_Qnty_Detail columns in order: SRNO, TAKANO, PCS, QTY.
 CREATE TABLE D_Trans_Qnty (
   Q_VNO INT AUTO_INCREMENT PRIMARY KEY, TRANVNO INT, SRNO INT, TAKANO INT, PCS DECIMAL(18,3), QTY DECIMAL(18,3));
+-- Books (M_Trans.BOOKVNO): Book_Type SALE, PURCHASE, SALE CHALLAN, SALE ORDER, ...; AGBOOKVNO the book whose entries
+-- this book's entries are brought in against. No BAL call writes it.
+CREATE TABLE Book_Setting (
+  BOOKVNO INT AUTO_INCREMENT PRIMARY KEY, Book_Name VARCHAR(200), Book_Type VARCHAR(30), AGBOOKVNO INT, COMPCODE INT);
+-- Columns of a book's entry grid (Insert_Book_Design). _Dt_Detail columns in order: BOOKVNO, Column_Name, Caption,
+-- Visible, Width, Col_Order.
+CREATE TABLE Book_Design (
+  Id INT AUTO_INCREMENT PRIMARY KEY, BOOKVNO INT, Column_Name VARCHAR(100), Caption VARCHAR(100), Visible TINYINT(1),
+  Width INT, Col_Order INT);
+-- Barcode labels (Insert_BARCODEDETAIL), one row per barcode and company. _Dt_Detail columns in order: BARCODE,
+-- QUALVNO, COLOVNO, DESIGNVNO, SIZEVNO, QTY, RATE.
+CREATE TABLE Barcode_Detail (
+  Id INT AUTO_INCREMENT PRIMARY KEY, BARCODE VARCHAR(50), QUALVNO INT, COLOVNO INT, DESIGNVNO INT, SIZEVNO INT,
+  QTY DECIMAL(18,3), RATE DECIMAL(18,3), COMPCODE INT, YEARID INT);
+-- Changes made to transactions (UpdateModifyRegister). _Dt_Detail columns in order: VNO, ModType (EDIT, DELETE, ...),
+-- USERID, MDATE, REMARK.
+CREATE TABLE Modify_Register (
+  Id INT AUTO_INCREMENT PRIMARY KEY, COMPCODE INT, VNO INT, ModType VARCHAR(20), USERID INT, MDATE DATETIME,
+  REMARK VARCHAR(500));
+
+DELIMITER $$
+-- Writes a transaction's lines and quantities anew; a line keeps its D_VNO by SRNO, so lines against it stay linked.
+CREATE PROCEDURE M_Trans_Lines(p_VNO INT, p_Dt_Detail LONGTEXT, p_Dt_Qnty_Detail LONGTEXT)
+BEGIN
+  DROP TEMPORARY TABLE IF EXISTS M_Trans_Old;
+  CREATE TEMPORARY TABLE M_Trans_Old SELECT SRNO, D_VNO FROM D_Trans WHERE TRANVNO = p_VNO;
+  DELETE FROM D_Trans WHERE TRANVNO = p_VNO;
+  DELETE FROM D_Trans_Qnty WHERE TRANVNO = p_VNO;
+  INSERT INTO D_Trans (D_VNO, TRANVNO, SRNO, QUALVNO, COLOVNO, DESIGNVNO, SIZEVNO, BARCODE, PCS, QTY, RATE, GROSSRATE, AMOUNT,
+    GSTP, CGST, SGST, IGST, CESS, REMARK1, REMARK2, REMARK3, REMARK4, AGDVNO)
+  SELECT (SELECT MIN(o.D_VNO) FROM M_Trans_Old o WHERE o.SRNO = j.SRNO), p_VNO, j.*
+  FROM JSON_TABLE(IFNULL(p_Dt_Detail, '[]'), '$[*]' COLUMNS (SRNO INT PATH '$[0]', QUALVNO INT PATH '$[1]',
+    COLOVNO INT PATH '$[2]', DESIGNVNO INT PATH '$[3]', SIZEVNO INT PATH '$[4]', BARCODE VARCHAR(50) PATH '$[5]',
+    PCS DECIMAL(18,3) PATH '$[6]', QTY DECIMAL(18,3) PATH '$[7]', RATE DECIMAL(18,3) PATH '$[8]',
+    GROSSRATE DECIMAL(18,3) PATH '$[9]', AMOUNT DECIMAL(18,2) PATH '$[10]', GSTP DECIMAL(18,3) PATH '$[11]',
+    CGST DECIMAL(18,2) PATH '$[12]', SGST DECIMAL(18,2) PATH '$[13]', IGST DECIMAL(18,2) PATH '$[14]',
+    CESS DECIMAL(18,2) PATH '$[15]', REMARK1 VARCHAR(200) PATH '$[16]', REMARK2 VARCHAR(200) PATH '$[17]',
+    REMARK3 VARCHAR(200) PATH '$[18]', REMARK4 VARCHAR(200) PATH '$[19]', AGDVNO INT PATH '$[20]')) j;
+  INSERT INTO D_Trans_Qnty (TRANVNO, SRNO, TAKANO, PCS, QTY) SELECT p_VNO, q.*
+  FROM JSON_TABLE(IFNULL(p_Dt_Qnty_Detail, '[]'), '$[*]' COLUMNS (SRNO INT PATH '$[0]', TAKANO INT PATH '$[1]',
+    PCS DECIMAL(18,3) PATH '$[2]', QTY DECIMAL(18,3) PATH '$[3]')) q;
+  DROP TEMPORARY TABLE M_Trans_Old;
+END$$
+
+CREATE PROCEDURE M_Trans_Insert(INOUT p_RetVal BIGINT, p_INOUT VARCHAR(10), p_BOOKVNO INT, p_ACCODE INT,
+  p_BROKACCODE1 INT, p_BROKACCODE2 INT, p_BROKACCODE3 INT, p_EDATE DATETIME, p_DUEDATE DATETIME, p_BILLNO VARCHAR(50),
+  p_LOTNO VARCHAR(50), p_GROSSAMT DECIMAL(18,2), p_ADDP1 DECIMAL(18,3), p_ADDP2 DECIMAL(18,3), p_ADDP3 DECIMAL(18,3),
+  p_ADDP4 DECIMAL(18,3), p_ADDP5 DECIMAL(18,3), p_ADDP6 DECIMAL(18,3), p_ADDP7 DECIMAL(18,3), p_ADDP8 DECIMAL(18,3),
+  p_ADDA1 DECIMAL(18,2), p_ADDA2 DECIMAL(18,2), p_ADDA3 DECIMAL(18,2), p_ADDA4 DECIMAL(18,2), p_ADDA5 DECIMAL(18,2),
+  p_ADDA6 DECIMAL(18,2), p_ADDA7 DECIMAL(18,2), p_ADDA8 DECIMAL(18,2), p_NETAMT DECIMAL(18,2), p_REMARK1 VARCHAR(500),
+  p_REMARK2 VARCHAR(500), p_REMARK3 VARCHAR(500), p_CHALNO VARCHAR(50), p_CHALDATE DATETIME, p_CRDRNO VARCHAR(50),
+  p_CRDRDATE DATETIME, p_ORDERNO VARCHAR(50), p_ORDERDATE DATETIME, p_AGAINSTNO VARCHAR(50), p_AGAINSTDATE DATETIME,
+  p_LOCATVNO INT, p_TRNSACCODE INT, p_TRNSDATE DATETIME, p_LRNO VARCHAR(50), p_SELFNO VARCHAR(50),
+  p_FREIGHT DECIMAL(18,2), p_WEIGHT DECIMAL(18,3), p_AGBVNO INT, p_TRANAMT DECIMAL(18,2), p_AC1ACCODE INT,
+  p_ACAMT1P DECIMAL(18,3), p_ACAMT1 DECIMAL(18,2), p_ONACCODE INT, p_VEHICLENO VARCHAR(50), p_TCGST DECIMAL(18,2),
+  p_TCGSTP DECIMAL(18,3), p_TSGST DECIMAL(18,2), p_TSGSTP DECIMAL(18,3), p_TIGST DECIMAL(18,2), p_TIGSTP DECIMAL(18,3),
+  p_TDSP DECIMAL(18,3), p_TDS DECIMAL(18,2), p_TCESS DECIMAL(18,2), p_TCESSP DECIMAL(18,3), p_RCM TINYINT(1),
+  p_INVTYPE VARCHAR(50), p_ROUNDING DECIMAL(18,2), p_COMPCODE INT, p_CDACCODE INT, p_CDREASON VARCHAR(200), p_YEARID INT,
+  p_BillNoSeries INT, p_EwayNo VARCHAR(50), p_BillNoPrefix VARCHAR(20), p_RCVCASH DECIMAL(18,2), p_RCVCARD DECIMAL(18,2),
+  p_RCVCHEQUE DECIMAL(18,2), p_RCVWALLET DECIMAL(18,2), p_RCVCOUPON DECIMAL(18,2), p_APCODE INT,
+  p_PAYMENTTERMS VARCHAR(200), p_DELIVERYMODE VARCHAR(200), p_MODEOFSHIPMENT VARCHAR(200), p_TOLERANCE DECIMAL(18,3),
+  p_PINO VARCHAR(50), p_widhth DECIMAL(18,3), p_CURRENCY VARCHAR(20), p_CRATE DECIMAL(18,3), p_Portcode VARCHAR(50),
+  p_ShipBillNo VARCHAR(50), p_ShipDate DATETIME, p_Dt_Detail LONGTEXT, p_Dt_Qnty_Detail LONGTEXT, p_CBY INT)
+BEGIN
+  INSERT INTO M_Trans (`INOUT`, BOOKVNO, ACCODE, BROKACCODE1, BROKACCODE2, BROKACCODE3, EDATE, DUEDATE, BILLNO, LOTNO,
+    GROSSAMT, ADDP1, ADDP2, ADDP3, ADDP4, ADDP5, ADDP6, ADDP7, ADDP8, ADDA1, ADDA2, ADDA3, ADDA4, ADDA5, ADDA6, ADDA7,
+    ADDA8, NETAMT, REMARK1, REMARK2, REMARK3, CHALNO, CHALDATE, CRDRNO, CRDRDATE, ORDERNO, ORDERDATE, AGAINSTNO,
+    AGAINSTDATE, LOCATVNO, TRNSACCODE, TRNSDATE, LRNO, SELFNO, FREIGHT, WEIGHT, AGBVNO, TRANAMT, AC1ACCODE, ACAMT1P,
+    ACAMT1, ONACCODE, VEHICLENO, TCGST, TCGSTP, TSGST, TSGSTP, TIGST, TIGSTP, TDSP, TDS, TCESS, TCESSP, RCM, INVTYPE,
+    ROUNDING, COMPCODE, CDACCODE, CDREASON, YEARID, BillNoSeries, EwayNo, BillNoPrefix, RCVCASH, RCVCARD, RCVCHEQUE,
+    RCVWALLET, RCVCOUPON, APCODE, PAYMENTTERMS, DELIVERYMODE, MODEOFSHIPMENT, TOLERANCE, PINO, widhth, CURRENCY, CRATE,
+    Portcode, ShipBillNo, ShipDate, CBY)
+  VALUES (p_INOUT, p_BOOKVNO, p_ACCODE, p_BROKACCODE1, p_BROKACCODE2, p_BROKACCODE3, p_EDATE, p_DUEDATE, p_BILLNO,
+    p_LOTNO, p_GROSSAMT, p_ADDP1, p_ADDP2, p_ADDP3, p_ADDP4, p_ADDP5, p_ADDP6, p_ADDP7, p_ADDP8, p_ADDA1, p_ADDA2, p_ADDA3,
+    p_ADDA4, p_ADDA5, p_ADDA6, p_ADDA7, p_ADDA8, p_NETAMT, p_REMARK1, p_REMARK2, p_REMARK3, p_CHALNO, p_CHALDATE,
+    p_CRDRNO, p_CRDRDATE, p_ORDERNO, p_ORDERDATE, p_AGAINSTNO, p_AGAINSTDATE, p_LOCATVNO, p_TRNSACCODE, p_TRNSDATE,
+    p_LRNO, p_SELFNO, p_FREIGHT, p_WEIGHT, p_AGBVNO, p_TRANAMT, p_AC1ACCODE, p_ACAMT1P, p_ACAMT1, p_ONACCODE,
+    p_VEHICLENO, p_TCGST, p_TCGSTP, p_TSGST, p_TSGSTP, p_TIGST, p_TIGSTP, p_TDSP, p_TDS, p_TCESS, p_TCESSP, p_RCM,
+    p_INVTYPE, p_ROUNDING, p_COMPCODE, p_CDACCODE, p_CDREASON, p_YEARID, p_BillNoSeries, p_EwayNo, p_BillNoPrefix,
+    p_RCVCASH, p_RCVCARD, p_RCVCHEQUE, p_RCVWALLET, p_RCVCOUPON, p_APCODE, p_PAYMENTTERMS, p_DELIVERYMODE,
+    p_MODEOFSHIPMENT, p_TOLERANCE, p_PINO, p_widhth, p_CURRENCY, p_CRATE, p_Portcode, p_ShipBillNo, p_ShipDate, p_CBY);
+  SET p_RetVal = LAST_INSERT_ID();
+  CALL M_Trans_Lines(p_RetVal, p_Dt_Detail, p_Dt_Qnty_Detail);
+END$$
+
+CREATE PROCEDURE M_Trans_Update(INOUT p_RetVal BIGINT, p_VNO INT, p_INOUT VARCHAR(10), p_BOOKVNO INT, p_ACCODE INT,
+  p_BROKACCODE1 INT, p_BROKACCODE2 INT, p_BROKACCODE3 INT, p_EDATE DATETIME, p_DUEDATE DATETIME, p_BILLNO VARCHAR(50),
+  p_LOTNO VARCHAR(50), p_GROSSAMT DECIMAL(18,2), p_ADDP1 DECIMAL(18,3), p_ADDP2 DECIMAL(18,3), p_ADDP3 DECIMAL(18,3),
+  p_ADDP4 DECIMAL(18,3), p_ADDP5 DECIMAL(18,3), p_ADDP6 DECIMAL(18,3), p_ADDP7 DECIMAL(18,3), p_ADDP8 DECIMAL(18,3),
+  p_ADDA1 DECIMAL(18,2), p_ADDA2 DECIMAL(18,2), p_ADDA3 DECIMAL(18,2), p_ADDA4 DECIMAL(18,2), p_ADDA5 DECIMAL(18,2),
+  p_ADDA6 DECIMAL(18,2), p_ADDA7 DECIMAL(18,2), p_ADDA8 DECIMAL(18,2), p_NETAMT DECIMAL(18,2), p_REMARK1 VARCHAR(500),
+  p_REMARK2 VARCHAR(500), p_REMARK3 VARCHAR(500), p_CHALNO VARCHAR(50), p_CHALDATE DATETIME, p_CRDRNO VARCHAR(50),
+  p_CRDRDATE DATETIME, p_ORDERNO VARCHAR(50), p_ORDERDATE DATETIME, p_AGAINSTNO VARCHAR(50), p_AGAINSTDATE DATETIME,
+  p_LOCATVNO INT, p_TRNSACCODE INT, p_TRNSDATE DATETIME, p_LRNO VARCHAR(50), p_SELFNO VARCHAR(50),
+  p_FREIGHT DECIMAL(18,2), p_WEIGHT DECIMAL(18,3), p_AGBVNO INT, p_TRANAMT DECIMAL(18,2), p_AC1ACCODE INT,
+  p_ACAMT1P DECIMAL(18,3), p_ACAMT1 DECIMAL(18,2), p_ONACCODE INT, p_VEHICLENO VARCHAR(50), p_TCGST DECIMAL(18,2),
+  p_TCGSTP DECIMAL(18,3), p_TSGST DECIMAL(18,2), p_TSGSTP DECIMAL(18,3), p_TIGST DECIMAL(18,2), p_TIGSTP DECIMAL(18,3),
+  p_TDSP DECIMAL(18,3), p_TDS DECIMAL(18,2), p_TCESS DECIMAL(18,2), p_TCESSP DECIMAL(18,3), p_RCM TINYINT(1),
+  p_INVTYPE VARCHAR(50), p_ROUNDING DECIMAL(18,2), p_COMPCODE INT, p_CDACCODE INT, p_CDREASON VARCHAR(200), p_YEARID INT,
+  p_BillNoSeries INT, p_EwayNo VARCHAR(50), p_BillNoPrefix VARCHAR(20), p_RCVCASH DECIMAL(18,2), p_RCVCARD DECIMAL(18,2),
+  p_RCVCHEQUE DECIMAL(18,2), p_RCVWALLET DECIMAL(18,2), p_RCVCOUPON DECIMAL(18,2), p_APCODE INT,
+  p_PAYMENTTERMS VARCHAR(200), p_DELIVERYMODE VARCHAR(200), p_MODEOFSHIPMENT VARCHAR(200), p_TOLERANCE DECIMAL(18,3),
+  p_PINO VARCHAR(50), p_widhth DECIMAL(18,3), p_CURRENCY VARCHAR(20), p_CRATE DECIMAL(18,3), p_Portcode VARCHAR(50),
+  p_ShipBillNo VARCHAR(50), p_ShipDate DATETIME, p_Dt_Detail LONGTEXT, p_Dt_Qnty_Detail LONGTEXT, p_MBY INT)
+BEGIN
+  SET p_RetVal = 0;
+  IF EXISTS (SELECT 1 FROM M_Trans WHERE VNO = p_VNO) THEN
+    UPDATE M_Trans SET `INOUT` = p_INOUT, BOOKVNO = p_BOOKVNO, ACCODE = p_ACCODE, BROKACCODE1 = p_BROKACCODE1,
+      BROKACCODE2 = p_BROKACCODE2, BROKACCODE3 = p_BROKACCODE3, EDATE = p_EDATE, DUEDATE = p_DUEDATE, BILLNO = p_BILLNO,
+      LOTNO = p_LOTNO, GROSSAMT = p_GROSSAMT, ADDP1 = p_ADDP1, ADDP2 = p_ADDP2, ADDP3 = p_ADDP3, ADDP4 = p_ADDP4,
+      ADDP5 = p_ADDP5, ADDP6 = p_ADDP6, ADDP7 = p_ADDP7, ADDP8 = p_ADDP8, ADDA1 = p_ADDA1, ADDA2 = p_ADDA2, ADDA3 = p_ADDA3,
+      ADDA4 = p_ADDA4, ADDA5 = p_ADDA5, ADDA6 = p_ADDA6, ADDA7 = p_ADDA7, ADDA8 = p_ADDA8, NETAMT = p_NETAMT,
+      REMARK1 = p_REMARK1, REMARK2 = p_REMARK2, REMARK3 = p_REMARK3, CHALNO = p_CHALNO, CHALDATE = p_CHALDATE,
+      CRDRNO = p_CRDRNO, CRDRDATE = p_CRDRDATE, ORDERNO = p_ORDERNO, ORDERDATE = p_ORDERDATE, AGAINSTNO = p_AGAINSTNO,
+      AGAINSTDATE = p_AGAINSTDATE, LOCATVNO = p_LOCATVNO, TRNSACCODE = p_TRNSACCODE, TRNSDATE = p_TRNSDATE,
+      LRNO = p_LRNO, SELFNO = p_SELFNO, FREIGHT = p_FREIGHT, WEIGHT = p_WEIGHT, AGBVNO = p_AGBVNO, TRANAMT = p_TRANAMT,
+      AC1ACCODE = p_AC1ACCODE, ACAMT1P = p_ACAMT1P, ACAMT1 = p_ACAMT1, ONACCODE = p_ONACCODE, VEHICLENO = p_VEHICLENO,
+      TCGST = p_TCGST, TCGSTP = p_TCGSTP, TSGST = p_TSGST, TSGSTP = p_TSGSTP, TIGST = p_TIGST, TIGSTP = p_TIGSTP,
+      TDSP = p_TDSP, TDS = p_TDS, TCESS = p_TCESS, TCESSP = p_TCESSP, RCM = p_RCM, INVTYPE = p_INVTYPE,
+      ROUNDING = p_ROUNDING, COMPCODE = p_COMPCODE, CDACCODE = p_CDACCODE, CDREASON = p_CDREASON, YEARID = p_YEARID,
+      BillNoSeries = p_BillNoSeries, EwayNo = p_EwayNo, BillNoPrefix = p_BillNoPrefix, RCVCASH = p_RCVCASH,
+      RCVCARD = p_RCVCARD, RCVCHEQUE = p_RCVCHEQUE, RCVWALLET = p_RCVWALLET, RCVCOUPON = p_RCVCOUPON, APCODE = p_APCODE,
+      PAYMENTTERMS = p_PAYMENTTERMS, DELIVERYMODE = p_DELIVERYMODE, MODEOFSHIPMENT = p_MODEOFSHIPMENT,
+      TOLERANCE = p_TOLERANCE, PINO = p_PINO, widhth = p_widhth, CURRENCY = p_CURRENCY, CRATE = p_CRATE,
+      Portcode = p_Portcode, ShipBillNo = p_ShipBillNo, ShipDate = p_ShipDate, MBY = p_MBY
+    WHERE VNO = p_VNO;
+    CALL M_Trans_Lines(p_VNO, p_Dt_Detail, p_Dt_Qnty_Detail);
+    SET p_RetVal = p_VNO;
+  END IF;
+END$$
+
+CREATE PROCEDURE M_Trans_Delete(INOUT p_RetVal BIGINT, p_VNO INT)
+BEGIN
+  CALL M_Trans_Lines(p_VNO, NULL, NULL);
+  DELETE FROM M_Trans WHERE VNO = p_VNO;
+  SET p_RetVal = ROW_COUNT();
+END$$
+
+-- Runs p_Sql WHERE 1=1 <p_Cond> <p_Tail>: p_Cond a condition the caller appends, p_Tail fixed text of the caller.
+CREATE PROCEDURE M_Trans_Sel(p_Sql TEXT, p_Cond TEXT, p_Tail TEXT)
+BEGIN
+  SET @M_Trans_q = CONCAT(p_Sql, ' WHERE 1=1 ', IFNULL(p_Cond, ''), p_Tail);
+  PREPARE s FROM @M_Trans_q; EXECUTE s; DEALLOCATE PREPARE s;
+END$$
+
+-- The transaction form's start: each string a condition for its set (book settings, mail settings, book design,
+-- the last transaction).
+CREATE PROCEDURE M_Trans_Load(p_GlballbookSettingMaster TEXT, p_dtmail TEXT, p_GlbBookDesign TEXT, p_dtlastrecord TEXT)
+BEGIN
+  CALL M_Trans_Sel('SELECT * FROM Book_Setting', p_GlballbookSettingMaster, '');
+  CALL M_Trans_Sel('SELECT * FROM MailConfiguration', p_dtmail, '');
+  CALL M_Trans_Sel('SELECT * FROM Book_Design', p_GlbBookDesign, ' ORDER BY BOOKVNO, Col_Order');
+  CALL M_Trans_Sel('SELECT * FROM M_Trans', p_dtlastrecord, ' ORDER BY VNO DESC LIMIT 1');
+END$$
+
+-- OutColumn other than '0' adds OUTAMT, the bill's amount less what vouchers settled.
+CREATE PROCEDURE M_Trans_GetData(p_SearchParam TEXT, p_OutColumn VARCHAR(10))
+BEGIN
+  CALL M_Trans_Sel(CONCAT('SELECT M_Trans.*, Acc_Ledger_Master.Account_Name', IF(IFNULL(p_OutColumn, '0') = '0', '',
+    ', M_Trans.NETAMT - IFNULL((SELECT SUM(AMOUNT) FROM D_Ledger WHERE BILLVNO = M_Trans.VNO), 0) AS OUTAMT'),
+    ' FROM M_Trans LEFT JOIN Acc_Ledger_Master ON Acc_Ledger_Master.Account_id = M_Trans.ACCODE'),
+    p_SearchParam, ' ORDER BY M_Trans.EDATE, M_Trans.VNO');
+END$$
+
+-- Headers WHERE <SearchParam>; lines and their quantities WHERE <SearchParamDtl> (over D_Trans).
+CREATE PROCEDURE M_Trans_GetDataMasterDetail(p_SearchParam TEXT, p_SearchParamDtl TEXT)
+BEGIN
+  CALL M_Trans_GetData(p_SearchParam, '0');
+  CALL M_Trans_Sel('SELECT D_Trans.*, M_Item.Item_Name FROM D_Trans LEFT JOIN M_Item ON M_Item.Item_Id = D_Trans.QUALVNO',
+    p_SearchParamDtl, ' ORDER BY D_Trans.TRANVNO, D_Trans.SRNO');
+  CALL M_Trans_Sel('SELECT D_Trans_Qnty.* FROM D_Trans_Qnty JOIN D_Trans ON D_Trans.TRANVNO = D_Trans_Qnty.TRANVNO
+    AND D_Trans.SRNO = D_Trans_Qnty.SRNO', p_SearchParamDtl, ' ORDER BY D_Trans_Qnty.TRANVNO, D_Trans_Qnty.SRNO, TAKANO');
+END$$
+
+CREATE PROCEDURE M_Trans_GetData_Detail(p_CompId INT, p_YearId INT, p_BVNO INT)
+BEGIN
+  SELECT m.VNO, m.BILLNO, m.EDATE, m.ACCODE, d.*, i.Item_Name FROM D_Trans d JOIN M_Trans m ON m.VNO = d.TRANVNO
+  LEFT JOIN M_Item i ON i.Item_Id = d.QUALVNO
+  WHERE m.COMPCODE = p_CompId AND m.YEARID = p_YearId AND m.BOOKVNO = p_BVNO ORDER BY m.VNO, d.SRNO;
+END$$
+
+-- TL 'L': voucher V_id = VNO and its bills; otherwise transaction VNO, its lines and quantities.
+CREATE PROCEDURE GetVoucherDetail(p_VNO INT, p_TL VARCHAR(10))
+BEGIN
+  IF p_TL = 'L' THEN
+    SELECT * FROM M_Ledger WHERE V_id = p_VNO;
+    SELECT * FROM D_Ledger WHERE V_id = p_VNO;
+  ELSE
+    SELECT * FROM M_Trans WHERE VNO = p_VNO;
+    SELECT * FROM D_Trans WHERE TRANVNO = p_VNO ORDER BY SRNO;
+    SELECT * FROM D_Trans_Qnty WHERE TRANVNO = p_VNO ORDER BY SRNO, TAKANO;
+  END IF;
+END$$
+
+CREATE PROCEDURE Get_VoucherNo(p_CompId INT, p_YearId INT, p_BVNO VARCHAR(20), p_Prefix VARCHAR(20))
+BEGIN
+  SELECT IFNULL(MAX(BillNoSeries), 0) + 1 AS VoucherNo FROM M_Trans
+  WHERE COMPCODE = p_CompId AND YEARID = p_YearId AND BOOKVNO = p_BVNO AND IFNULL(BillNoPrefix, '') = IFNULL(p_Prefix, '');
+END$$
+
+-- In use: a line of another transaction is against one of its lines, or a voucher settles it.
+CREATE PROCEDURE VNO_INUSE(INOUT p_RetVal BIGINT, p_VNO INT)
+BEGIN
+  SET p_RetVal = EXISTS (SELECT 1 FROM D_Trans d JOIN D_Trans s ON s.D_VNO = d.AGDVNO WHERE s.TRANVNO = p_VNO
+      AND d.TRANVNO <> p_VNO) OR EXISTS (SELECT 1 FROM D_Ledger WHERE BILLVNO = p_VNO);
+END$$
+
+-- The number of other transactions with the bill number in the book, company and year (0: free).
+CREATE PROCEDURE M_Trans_INVNOCHECK(INOUT p_RetVal BIGINT, p_VNO INT, p_BOOKVNO INT, p_ACCODE INT, p_BILLNO VARCHAR(50),
+  p_COMPCODE INT, p_YEARID INT, p_BillNoSeries INT, p_BillNoPrefix VARCHAR(20))
+BEGIN
+  SELECT COUNT(*) INTO p_RetVal FROM M_Trans WHERE BOOKVNO = p_BOOKVNO AND COMPCODE = p_COMPCODE AND YEARID = p_YEARID
+    AND BILLNO = p_BILLNO AND IFNULL(BillNoPrefix, '') = IFNULL(p_BillNoPrefix, '') AND VNO <> IFNULL(p_VNO, 0);
+END$$
+
+-- Blocked: the entry date is on or before the party's lock date.
+CREATE PROCEDURE GetPartyIsBlocked(p_Edate DATETIME, p_Accode INT)
+BEGIN
+  SELECT IFNULL(p_Edate <= AccLockDate, 0) FROM Acc_Ledger_Master WHERE Account_id = p_Accode;
+END$$
+
+CREATE PROCEDURE Update_ModifyRegister(INOUT p_RetVal BIGINT, p_Dt_Detail LONGTEXT, p_CompId INT)
+BEGIN
+  INSERT INTO Modify_Register (COMPCODE, VNO, ModType, USERID, MDATE, REMARK) SELECT p_CompId, j.*
+  FROM JSON_TABLE(IFNULL(p_Dt_Detail, '[]'), '$[*]' COLUMNS (VNO INT PATH '$[0]', ModType VARCHAR(20) PATH '$[1]',
+    USERID INT PATH '$[2]', MDATE DATETIME PATH '$[3]', REMARK VARCHAR(500) PATH '$[4]')) j;
+  SET p_RetVal = ROW_COUNT();
+END$$
+
+-- Lines not yet brought in: no line of another entry is against them (AGDVNO).
+CREATE PROCEDURE M_Trans_Get_AgainstChln_MasterData(p_BOOKVNO INT, p_CompId INT)
+BEGIN
+  SELECT m.*, a.Account_Name FROM M_Trans m LEFT JOIN Acc_Ledger_Master a ON a.Account_id = m.ACCODE
+  WHERE m.BOOKVNO = p_BOOKVNO AND m.COMPCODE = p_CompId AND EXISTS (SELECT 1 FROM D_Trans d WHERE d.TRANVNO = m.VNO
+    AND NOT EXISTS (SELECT 1 FROM D_Trans b WHERE b.AGDVNO = d.D_VNO)) ORDER BY m.EDATE, m.VNO;
+END$$
+
+-- Orders of the party with quantity pending: ordered less what lines in books of type CBOOKType (other than entry VNO)
+-- brought in against each line.
+CREATE PROCEDURE M_Trans_Get_AgainstOrd_MasterData(p_BOOKVNO INT, p_CompId INT, p_ACCODE INT, p_VNO INT,
+  p_CBOOKType VARCHAR(30))
+BEGIN
+  SELECT m.*, a.Account_Name, SUM(p.PENDQTY) AS PENDQTY FROM M_Trans m
+  JOIN (SELECT d.TRANVNO, GREATEST(d.QTY - IFNULL((SELECT SUM(b.QTY) FROM D_Trans b JOIN M_Trans bm ON bm.VNO = b.TRANVNO
+      JOIN Book_Setting bs ON bs.BOOKVNO = bm.BOOKVNO WHERE b.AGDVNO = d.D_VNO AND bm.VNO <> IFNULL(p_VNO, 0)
+      AND bs.Book_Type = p_CBOOKType), 0), 0) AS PENDQTY FROM D_Trans d) p ON p.TRANVNO = m.VNO
+  LEFT JOIN Acc_Ledger_Master a ON a.Account_id = m.ACCODE
+  WHERE m.BOOKVNO = p_BOOKVNO AND m.COMPCODE = p_CompId AND m.ACCODE = p_ACCODE
+  GROUP BY m.VNO HAVING PENDQTY > 0 ORDER BY m.EDATE, m.VNO;
+END$$
+
+-- The party's bill lines in book BOOKVNO with quantity pending (less what lines of book CBOOKVNO, other than entry Vno,
+-- brought in against them), then their quantities; a D_VNO, QUALVNO or COLOVNO of 0 matches any.
+CREATE PROCEDURE M_Trans_Get_AgainstBillNo(p_BOOKVNO INT, p_CompId INT, p_partyId INT, p_D_VNO INT, p_Vno INT,
+  p_CBOOKVNO INT, p_QUALVNO INT, p_COLOVNO INT)
+BEGIN
+  DROP TEMPORARY TABLE IF EXISTS M_Trans_Ag;
+  CREATE TEMPORARY TABLE M_Trans_Ag SELECT m.VNO, m.BILLNO, m.EDATE, m.ACCODE, d.*, d.QTY - IFNULL((SELECT SUM(b.QTY)
+      FROM D_Trans b JOIN M_Trans bm ON bm.VNO = b.TRANVNO WHERE b.AGDVNO = d.D_VNO AND bm.BOOKVNO = p_CBOOKVNO
+      AND bm.VNO <> IFNULL(p_Vno, 0)), 0) AS PENDQTY
+    FROM D_Trans d JOIN M_Trans m ON m.VNO = d.TRANVNO
+    WHERE m.BOOKVNO = p_BOOKVNO AND m.COMPCODE = p_CompId AND m.ACCODE = p_partyId AND p_D_VNO IN (0, d.D_VNO)
+      AND p_QUALVNO IN (0, d.QUALVNO) AND p_COLOVNO IN (0, d.COLOVNO);
+  DELETE FROM M_Trans_Ag WHERE PENDQTY <= 0;
+  SELECT * FROM M_Trans_Ag ORDER BY EDATE, VNO, SRNO;
+  SELECT q.* FROM D_Trans_Qnty q JOIN M_Trans_Ag g ON g.VNO = q.TRANVNO AND g.SRNO = q.SRNO ORDER BY q.TRANVNO, q.SRNO, q.TAKANO;
+  DROP TEMPORARY TABLE M_Trans_Ag;
+END$$
+
+-- 'Y' when the book's against book is a challan book, 'N' otherwise; no row for a book without one.
+CREATE PROCEDURE Get_agnstbIsChlnType(p_BOOKVNO INT)
+BEGIN
+  SELECT IF(a.Book_Type LIKE '%CHALLAN%', 'Y', 'N') FROM Book_Setting b JOIN Book_Setting a ON a.BOOKVNO = b.AGBOOKVNO
+  WHERE b.BOOKVNO = p_BOOKVNO;
+END$$
+
+CREATE PROCEDURE GetBook_Setting(p_SearchParam TEXT)
+BEGIN
+  CALL M_Trans_Sel('SELECT * FROM Book_Setting', p_SearchParam, ' ORDER BY BOOKVNO');
+END$$
+
+CREATE PROCEDURE GetBook_Design_Setting(p_SearchParam TEXT)
+BEGIN
+  CALL M_Trans_Sel('SELECT * FROM Book_Design', p_SearchParam, ' ORDER BY BOOKVNO, Col_Order');
+END$$
+
+-- Saves the design of each book in the table anew.
+CREATE PROCEDURE M_Book_Design_Insert(INOUT p_RetVal BIGINT, p_Dt_Detail LONGTEXT)
+BEGIN
+  DELETE FROM Book_Design WHERE BOOKVNO IN (SELECT BOOKVNO FROM JSON_TABLE(IFNULL(p_Dt_Detail, '[]'), '$[*]'
+    COLUMNS (BOOKVNO INT PATH '$[0]')) j);
+  INSERT INTO Book_Design (BOOKVNO, Column_Name, Caption, Visible, Width, Col_Order) SELECT j.*
+  FROM JSON_TABLE(IFNULL(p_Dt_Detail, '[]'), '$[*]' COLUMNS (BOOKVNO INT PATH '$[0]', Column_Name VARCHAR(100) PATH '$[1]',
+    Caption VARCHAR(100) PATH '$[2]', Visible TINYINT(1) PATH '$[3]', Width INT PATH '$[4]', Col_Order INT PATH '$[5]')) j;
+  SET p_RetVal = ROW_COUNT();
+END$$
+
+-- The highest taka number of the quality in the book, company and year (0 before the first).
+CREATE PROCEDURE GET_MaxTakaNo(p_COMPID INT, p_YearId INT, p_BVNO INT, p_QUALVNO INT)
+BEGIN
+  SELECT IFNULL(MAX(q.TAKANO), 0) AS MaxTakaNo FROM D_Trans_Qnty q
+  JOIN D_Trans d ON d.TRANVNO = q.TRANVNO AND d.SRNO = q.SRNO JOIN M_Trans m ON m.VNO = q.TRANVNO
+  WHERE m.COMPCODE = p_COMPID AND m.YEARID = p_YearId AND m.BOOKVNO = p_BVNO AND d.QUALVNO = p_QUALVNO;
+END$$
+
+CREATE PROCEDURE GET_ExistingTakaNo(p_COMPID INT, p_YearId INT, p_BVNO INT)
+BEGIN
+  SELECT q.TAKANO, d.QUALVNO, m.VNO, m.BILLNO FROM D_Trans_Qnty q
+  JOIN D_Trans d ON d.TRANVNO = q.TRANVNO AND d.SRNO = q.SRNO JOIN M_Trans m ON m.VNO = q.TRANVNO
+  WHERE m.COMPCODE = p_COMPID AND m.YEARID = p_YearId AND m.BOOKVNO = p_BVNO ORDER BY q.TAKANO;
+END$$
+
+CREATE PROCEDURE Insert_BARCODEDETAIL(INOUT p_RetVal BIGINT, p_Dt_Detail LONGTEXT, p_CompID INT, p_YEARID INT)
+BEGIN
+  DROP TEMPORARY TABLE IF EXISTS M_Trans_Bc;
+  CREATE TEMPORARY TABLE M_Trans_Bc SELECT j.* FROM JSON_TABLE(IFNULL(p_Dt_Detail, '[]'), '$[*]' COLUMNS (
+    BARCODE VARCHAR(50) PATH '$[0]', QUALVNO INT PATH '$[1]', COLOVNO INT PATH '$[2]', DESIGNVNO INT PATH '$[3]',
+    SIZEVNO INT PATH '$[4]', QTY DECIMAL(18,3) PATH '$[5]', RATE DECIMAL(18,3) PATH '$[6]')) j;
+  DELETE FROM Barcode_Detail WHERE COMPCODE = p_CompID AND BARCODE IN (SELECT BARCODE FROM M_Trans_Bc);
+  INSERT INTO Barcode_Detail (BARCODE, QUALVNO, COLOVNO, DESIGNVNO, SIZEVNO, QTY, RATE, COMPCODE, YEARID)
+  SELECT b.*, p_CompID, p_YEARID FROM M_Trans_Bc b;
+  SET p_RetVal = ROW_COUNT();
+  DROP TEMPORARY TABLE M_Trans_Bc;
+END$$
+
+-- Barcodes WHERE <SearchParam>, the first topRecord of them ('' all), with the item's GST rate in force on GstDate
+-- (the item's own rate where none is dated) and whether party ACCODE is in the state.
+CREATE PROCEDURE Get_BarcodeDetail(p_SearchParam TEXT, p_topRecord VARCHAR(20), p_ACCODE VARCHAR(20), p_GstDate VARCHAR(30))
+BEGIN
+  SET @M_Trans_q = CONCAT('SELECT Barcode_Detail.*, M_Item.Item_Name, M_Item.HSN_No, IFNULL((SELECT g.Gst FROM M_Item_GST g
+    WHERE g.Item_Id = Barcode_Detail.QUALVNO AND g.From_Date <= ? ORDER BY g.From_Date DESC LIMIT 1), M_Item.Gst) AS GSTP,
+    (SELECT InState FROM Acc_Ledger_Master WHERE Account_id = ?) AS InState
+    FROM Barcode_Detail LEFT JOIN M_Item ON M_Item.Item_Id = Barcode_Detail.QUALVNO WHERE 1=1 ',
+    IFNULL(p_SearchParam, ''), ' ORDER BY Barcode_Detail.Id LIMIT ?');
+  SET @M_Trans_d = CAST(p_GstDate AS DATETIME), @M_Trans_a = p_ACCODE,
+    @M_Trans_n = IF(IFNULL(p_topRecord, '') = '', 2147483647, CAST(p_topRecord AS UNSIGNED));
+  PREPARE s FROM @M_Trans_q; EXECUTE s USING @M_Trans_d, @M_Trans_a, @M_Trans_n; DEALLOCATE PREPARE s;
+END$$
+
+-- _Dt_Detail columns in order: VNO, ACCODE, BROKACCODE1, DUEDATE, TRNSACCODE, LRNO, REMARK1.
+CREATE PROCEDURE M_Trans_MultipleRecordUpdate(INOUT p_RetVal BIGINT, p_Dt_Detail LONGTEXT, p_COMPCODE INT)
+BEGIN
+  UPDATE M_Trans m JOIN JSON_TABLE(IFNULL(p_Dt_Detail, '[]'), '$[*]' COLUMNS (VNO INT PATH '$[0]', ACCODE INT PATH '$[1]',
+    BROKACCODE1 INT PATH '$[2]', DUEDATE DATETIME PATH '$[3]', TRNSACCODE INT PATH '$[4]', LRNO VARCHAR(50) PATH '$[5]',
+    REMARK1 VARCHAR(500) PATH '$[6]')) j ON j.VNO = m.VNO
+  SET m.ACCODE = j.ACCODE, m.BROKACCODE1 = j.BROKACCODE1, m.DUEDATE = j.DUEDATE, m.TRNSACCODE = j.TRNSACCODE,
+    m.LRNO = j.LRNO, m.REMARK1 = j.REMARK1
+  WHERE m.COMPCODE = p_COMPCODE;
+  SET p_RetVal = ROW_COUNT();
+END$$
+
+-- _Dt_Detail columns in order: D_VNO, QUALVNO, COLOVNO, DESIGNVNO, SIZEVNO, RATE, AMOUNT, REMARK1.
+CREATE PROCEDURE M_Trans_MultipleDetailRecordUpdate(INOUT p_RetVal BIGINT, p_Dt_Detail LONGTEXT, p_COMPCODE INT)
+BEGIN
+  UPDATE D_Trans d JOIN M_Trans m ON m.VNO = d.TRANVNO JOIN JSON_TABLE(IFNULL(p_Dt_Detail, '[]'), '$[*]' COLUMNS (
+    D_VNO INT PATH '$[0]', QUALVNO INT PATH '$[1]', COLOVNO INT PATH '$[2]', DESIGNVNO INT PATH '$[3]',
+    SIZEVNO INT PATH '$[4]', RATE DECIMAL(18,3) PATH '$[5]', AMOUNT DECIMAL(18,2) PATH '$[6]',
+    REMARK1 VARCHAR(200) PATH '$[7]')) j ON j.D_VNO = d.D_VNO
+  SET d.QUALVNO = j.QUALVNO, d.COLOVNO = j.COLOVNO, d.DESIGNVNO = j.DESIGNVNO, d.SIZEVNO = j.SIZEVNO, d.RATE = j.RATE,
+    d.AMOUNT = j.AMOUNT, d.REMARK1 = j.REMARK1
+  WHERE m.COMPCODE = p_COMPCODE;
+  SET p_RetVal = ROW_COUNT();
+END$$
+
+-- The transactions WHERE <SearchParam> with party, company, book and the printing user; their lines; their quantities.
+CREATE PROCEDURE GetTransactionPrint(p_SearchParam TEXT, p_USERID INT)
+BEGIN
+  DROP TEMPORARY TABLE IF EXISTS M_Trans_Prn;
+  CALL M_Trans_Sel('CREATE TEMPORARY TABLE M_Trans_Prn SELECT VNO FROM M_Trans', p_SearchParam, '');
+  SELECT m.*, a.Account_Name, a.Address1, a.Address2, a.GST_TIN_NO, a.Mobile_No, c.Comp_Name,
+    c.Address1 AS Comp_Address1, c.Address2 AS Comp_Address2, c.GST_TIN_NO AS Comp_GST_TIN_NO, b.Book_Name,
+    (SELECT Full_Name FROM M_Users WHERE UserID = p_USERID) AS PrintedBy
+  FROM M_Trans_Prn t JOIN M_Trans m ON m.VNO = t.VNO LEFT JOIN Acc_Ledger_Master a ON a.Account_id = m.ACCODE
+  LEFT JOIN Company_Master c ON c.Comp_Id = m.COMPCODE LEFT JOIN Book_Setting b ON b.BOOKVNO = m.BOOKVNO ORDER BY m.VNO;
+  SELECT d.*, i.Item_Name, i.HSN_No FROM M_Trans_Prn t JOIN D_Trans d ON d.TRANVNO = t.VNO
+  LEFT JOIN M_Item i ON i.Item_Id = d.QUALVNO ORDER BY d.TRANVNO, d.SRNO;
+  SELECT q.* FROM M_Trans_Prn t JOIN D_Trans_Qnty q ON q.TRANVNO = t.VNO ORDER BY q.TRANVNO, q.SRNO, q.TAKANO;
+  DROP TEMPORARY TABLE M_Trans_Prn;
+END$$
+
+-- Addresses for envelopes: companies WHERE <CompStr>, parties WHERE <PartyStr>, each with city and state names.
+CREATE PROCEDURE GetEvelopPrint(p_CompStr TEXT, p_PartyStr TEXT)
+BEGIN
+  CALL M_Trans_Sel('SELECT Company_Master.*, M_City.City_Name, M_State.State_Name FROM Company_Master
+    LEFT JOIN M_City ON M_City.City_Id = Company_Master.City_Id LEFT JOIN M_State ON M_State.State_Id = Company_Master.State_Id',
+    p_CompStr, ' ORDER BY Company_Master.Comp_Id');
+  CALL M_Trans_Sel('SELECT Acc_Ledger_Master.*, M_City.City_Name, M_State.State_Name FROM Acc_Ledger_Master
+    LEFT JOIN M_City ON M_City.City_Id = Acc_Ledger_Master.City_Id
+    LEFT JOIN M_State ON M_State.State_Id = Acc_Ledger_Master.State_Id', p_PartyStr, ' ORDER BY Acc_Ledger_Master.Account_Name');
+END$$
+DELIMITER ;
