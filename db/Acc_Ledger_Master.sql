@@ -1,4 +1,5 @@
--- Account ledgers of Acc_Ledger_Master, per company (Comp_Id); InAllFirm shows one in every company.
+-- Account ledgers of Acc_Ledger_Master, per company (Comp_Id); InAllFirm shows one in every company; Debit, Credit
+-- the year's totals of UPGRADE_LEDGER.
 CREATE TABLE Acc_Ledger_Master (
   Account_id INT AUTO_INCREMENT PRIMARY KEY, Account_Name VARCHAR(200), Group_Id INT, LedgerGroup_Id INT,
   Account_Code VARCHAR(50), Contact_Person VARCHAR(200), Address1 VARCHAR(500), Address2 VARCHAR(500), Broker INT,
@@ -9,7 +10,7 @@ CREATE TABLE Acc_Ledger_Master (
   Acc_BankName VARCHAR(200), Acc_Bank_Branch VARCHAR(200), Acc_ACNo VARCHAR(50), Acc_IFSC VARCHAR(50),
   Acc_SWIFT VARCHAR(50), Book_Type INT, AccLockDate DATETIME, CreditDays INT, CreditLimit DECIMAL(18,2), Account_Type INT,
   GstCheck TINYINT(1), TRNSACCODE INT, ADDLESS TINYINT(1), PNLRATIO DECIMAL(18,3), TCS TINYINT(1), YEARID INT,
-  InAllFirm TINYINT(1) DEFAULT 0);
+  InAllFirm TINYINT(1) DEFAULT 0, Debit DECIMAL(18,2), Credit DECIMAL(18,2));
 -- A ledger's opening bills in a company and year. _Dt_Detail columns in order: BILLNO, BILLDATE, AMOUNT.
 CREATE TABLE Acc_Opening_Bill (Id INT AUTO_INCREMENT PRIMARY KEY, Account_id INT, Comp_Id INT, YEARID INT,
   BILLNO VARCHAR(50), BILLDATE DATETIME, AMOUNT DECIMAL(18,2));

@@ -1,5 +1,6 @@
 -- Transactions (M_Trans.InsertM_Trans): the header, VNO its id (`INOUT` is a reserved word: quote it); COMPCODE,
--- YEARID, CBY from the session, MBY from UpdateM_Trans.
+-- YEARID, CBY from the session, MBY from UpdateM_Trans; AckNo, IRN, SignedInvoice, SignedQRCode of the e-invoice,
+-- BRCDATE the bank reconciliation date, DISPLAYINOUTSTANDING shows it in outstanding.
 CREATE TABLE M_Trans (
   VNO INT AUTO_INCREMENT PRIMARY KEY, `INOUT` VARCHAR(10), BOOKVNO INT, ACCODE INT, BROKACCODE1 INT, BROKACCODE2 INT,
   BROKACCODE3 INT, EDATE DATETIME, DUEDATE DATETIME, BILLNO VARCHAR(50), LOTNO VARCHAR(50), GROSSAMT DECIMAL(18,2),
@@ -17,7 +18,9 @@ CREATE TABLE M_Trans (
   EwayNo VARCHAR(50), BillNoPrefix VARCHAR(20), RCVCASH DECIMAL(18,2), RCVCARD DECIMAL(18,2), RCVCHEQUE DECIMAL(18,2),
   RCVWALLET DECIMAL(18,2), RCVCOUPON DECIMAL(18,2), APCODE INT, PAYMENTTERMS VARCHAR(200), DELIVERYMODE VARCHAR(200),
   MODEOFSHIPMENT VARCHAR(200), TOLERANCE DECIMAL(18,3), PINO VARCHAR(50), widhth DECIMAL(18,3), CURRENCY VARCHAR(20),
-  CRATE DECIMAL(18,3), Portcode VARCHAR(50), ShipBillNo VARCHAR(50), ShipDate DATETIME, CBY INT, MBY INT);
+  CRATE DECIMAL(18,3), Portcode VARCHAR(50), ShipBillNo VARCHAR(50), ShipDate DATETIME, CBY INT, MBY INT,
+  AckNo VARCHAR(50), IRN VARCHAR(100), SignedInvoice LONGTEXT, SignedQRCode TEXT, BRCDATE DATETIME,
+  DISPLAYINOUTSTANDING TINYINT(1) DEFAULT 1);
 -- Lines of a transaction (D_Trans.TRANVNO = M_Trans.VNO). _Dt_Detail columns in order: SRNO (line number),
 -- QUALVNO (item), COLOVNO, DESIGNVNO, SIZEVNO, BARCODE, PCS, QTY, RATE, GROSSRATE, AMOUNT (taxable), GSTP (rate),
 -- CGST, SGST, IGST, CESS (amounts), REMARK1, REMARK2, REMARK3, REMARK4, AGDVNO (the D_VNO of the line it is against, or 0).
@@ -30,3 +33,152 @@ CREATE TABLE D_Trans (
 -- _Dt_Qnty_Detail columns in order: SRNO, TAKANO, PCS, QTY.
 CREATE TABLE D_Trans_Qnty (
   Q_VNO INT AUTO_INCREMENT PRIMARY KEY, TRANVNO INT, SRNO INT, TAKANO INT, PCS DECIMAL(18,3), QTY DECIMAL(18,3));
+-- GSTR-2 purchase data of the portal, by return month. _Dt_Detail columns in order: RMONTH, RYEAR, GST_NO,
+-- Invoice_No, Invoice_Date, TaxValue, SGST, CGST, IGST, CESS, VALUE. VNO and RCDATE: the purchase it was reconciled with, and when.
+CREATE TABLE M_GSTR2 (
+  Id INT AUTO_INCREMENT PRIMARY KEY, COMPID INT, YEARID INT, RMONTH INT, RYEAR INT, GST_NO VARCHAR(50), Invoice_No VARCHAR(50),
+  Invoice_Date DATETIME, TaxValue DECIMAL(18,2), SGST DECIMAL(18,2), CGST DECIMAL(18,2), IGST DECIMAL(18,2),
+  CESS DECIMAL(18,2), VALUE DECIMAL(18,2), VNO INT, RCDATE DATETIME);
+-- A purchase (VNO) merged with a portal entry of GSTR-2 though they differ: both sides' values (O_ the other).
+CREATE TABLE M_GSTR2_Merge (
+  Id INT AUTO_INCREMENT PRIMARY KEY, VNO INT, MERGEDBY INT, Invoice_No VARCHAR(50), O_Invoice_No VARCHAR(50),
+  GST_NO VARCHAR(50), O_GST_NO VARCHAR(50), Invoice_Date DATETIME, O_Invoice_Date DATETIME, TaxValue DECIMAL(18,2),
+  O_TaxValue DECIMAL(18,2), SGST DECIMAL(18,2), O_SGST DECIMAL(18,2), CGST DECIMAL(18,2), O_CGST DECIMAL(18,2),
+  IGST DECIMAL(18,2), O_IGST DECIMAL(18,2), CESS DECIMAL(18,2), O_CESS DECIMAL(18,2), VALUE DECIMAL(18,2),
+  O_VALUE DECIMAL(18,2), MISMATCH VARCHAR(200), CompID INT, YearId INT);
+
+DELIMITER $$
+-- Numbers the book's bills 1, 2, ... in date order: BillNoSeries, and BILLNO as its prefix and number.
+CREATE PROCEDURE UPDATE_RENUMBERING(INOUT p_RetVal BIGINT, p_COMPID INT, p_YEARID INT, p_BOOKVNO INT)
+BEGIN
+  UPDATE M_Trans t JOIN (SELECT VNO, ROW_NUMBER() OVER (ORDER BY EDATE, VNO) n FROM M_Trans WHERE COMPCODE = p_COMPID
+    AND YEARID = p_YEARID AND BOOKVNO = p_BOOKVNO) r ON r.VNO = t.VNO
+  SET t.BillNoSeries = r.n, t.BILLNO = CONCAT(IFNULL(t.BillNoPrefix, ''), r.n);
+  SET p_RetVal = ROW_COUNT();
+END$$
+-- Numbers the book's vouchers (TRANVNO) 1, 2, ... in date order.
+CREATE PROCEDURE UPDATE_RENUMBERING_MLEDGER(INOUT p_RetVal BIGINT, p_COMPID INT, p_YEARID INT, p_BOOKVNO INT)
+BEGIN
+  UPDATE M_Ledger v JOIN (SELECT V_id, ROW_NUMBER() OVER (ORDER BY EDATE, V_id) n FROM M_Ledger WHERE COMPCODE = p_COMPID
+    AND YEARID = p_YEARID AND BOOKVNO = p_BOOKVNO) r ON r.V_id = v.V_id SET v.TRANVNO = r.n;
+  SET p_RetVal = ROW_COUNT();
+END$$
+CREATE PROCEDURE M_Trans_Update_EInvNo(INOUT p_RetVal BIGINT, p_CompId INT, p_BillNo VARCHAR(50), p_AckNo VARCHAR(50),
+  p_IRN VARCHAR(100), p_SignedInvoice LONGTEXT, p_SignedQRCode TEXT, p_EwayNo VARCHAR(50), p_YearId INT, p_BookVno INT)
+BEGIN
+  UPDATE M_Trans SET AckNo = p_AckNo, IRN = p_IRN, SignedInvoice = p_SignedInvoice, SignedQRCode = p_SignedQRCode,
+    EwayNo = p_EwayNo WHERE COMPCODE = p_CompId AND YEARID = p_YearId AND BOOKVNO = p_BookVno AND BILLNO = p_BillNo;
+  SET p_RetVal = ROW_COUNT();
+END$$
+CREATE PROCEDURE M_Trans_Update_EwayNo(INOUT p_RetVal BIGINT, p_CompId INT, p_BillNo VARCHAR(50), p_EwayNo VARCHAR(50),
+  p_YearId INT, p_BookVno INT)
+BEGIN
+  UPDATE M_Trans SET EwayNo = p_EwayNo
+  WHERE COMPCODE = p_CompId AND YEARID = p_YearId AND BOOKVNO = p_BookVno AND BILLNO = p_BillNo;
+  SET p_RetVal = ROW_COUNT();
+END$$
+-- Bills with their lines, party, transporter and items: what an e-invoice or e-way bill is made from.
+CREATE PROCEDURE GetInvDtlForEINV(p_SearchParam TEXT)
+  EXECUTE IMMEDIATE CONCAT('SELECT M_Trans.*, a.Account_Name, a.Address1, a.Address2, a.Pin_No, a.State_Id, a.GST_TIN_NO,
+    a.Distance, tr.Account_Name TransporterName, tr.GST_TIN_NO TransporterGSTIN, d.SRNO, d.QUALVNO, i.Item_Name,
+    i.HSN_No, i.UQC, d.PCS, d.QTY, d.RATE, d.AMOUNT, d.GSTP, d.CGST, d.SGST, d.IGST, d.CESS FROM M_Trans
+    JOIN D_Trans d ON d.TRANVNO = M_Trans.VNO LEFT JOIN M_Item i ON i.Item_Id = d.QUALVNO
+    LEFT JOIN Acc_Ledger_Master a ON a.Account_id = M_Trans.ACCODE LEFT JOIN Acc_Ledger_Master tr ON tr.Account_id = M_Trans.TRNSACCODE
+    WHERE 1=1 ', IFNULL(p_SearchParam, ''), ' ORDER BY M_Trans.VNO, d.SRNO')$$
+CREATE PROCEDURE GetInvDtlForEway(p_SearchParam TEXT) CALL GetInvDtlForEINV(p_SearchParam)$$
+-- Bills with their e-invoice and e-way bill numbers.
+CREATE PROCEDURE M_Trans_Einv_GetData(p_SearchParam TEXT)
+  EXECUTE IMMEDIATE CONCAT('SELECT M_Trans.VNO, M_Trans.BOOKVNO, M_Trans.BILLNO, M_Trans.EDATE, M_Trans.ACCODE, a.Account_Name,
+    a.GST_TIN_NO, M_Trans.NETAMT, M_Trans.AckNo, M_Trans.IRN, M_Trans.EwayNo, M_Trans.VEHICLENO FROM M_Trans
+    LEFT JOIN Acc_Ledger_Master a ON a.Account_id = M_Trans.ACCODE WHERE 1=1 ', IFNULL(p_SearchParam, ''),
+    ' ORDER BY M_Trans.EDATE, M_Trans.VNO')$$
+CREATE PROCEDURE M_Trans_Eway_GetData(p_SearchParam TEXT) CALL M_Trans_Einv_GetData(p_SearchParam)$$
+-- Saving a month again replaces its rows.
+CREATE PROCEDURE Insert_GSTR2(INOUT p_RetVal BIGINT, p_Dt_Detail LONGTEXT, p_CompID INT, p_YearId INT)
+BEGIN
+  CREATE OR REPLACE TEMPORARY TABLE g AS SELECT * FROM JSON_TABLE(IFNULL(p_Dt_Detail, '[]'), '$[*]' COLUMNS (
+    RMONTH INT PATH '$[0]', RYEAR INT PATH '$[1]', GST_NO VARCHAR(50) PATH '$[2]', Invoice_No VARCHAR(50) PATH '$[3]',
+    Invoice_Date DATETIME PATH '$[4]', TaxValue DECIMAL(18,2) PATH '$[5]', SGST DECIMAL(18,2) PATH '$[6]',
+    CGST DECIMAL(18,2) PATH '$[7]', IGST DECIMAL(18,2) PATH '$[8]', CESS DECIMAL(18,2) PATH '$[9]',
+    VALUE DECIMAL(18,2) PATH '$[10]')) j;
+  DELETE FROM M_GSTR2 WHERE COMPID = p_CompID AND (RMONTH, RYEAR) IN (SELECT RMONTH, RYEAR FROM g);
+  INSERT INTO M_GSTR2 (COMPID, YEARID, RMONTH, RYEAR, GST_NO, Invoice_No, Invoice_Date, TaxValue, SGST, CGST, IGST, CESS, VALUE)
+    SELECT p_CompID, p_YearId, g.* FROM g;
+  SET p_RetVal = ROW_COUNT();
+  DROP TEMPORARY TABLE g;
+END$$
+CREATE PROCEDURE GET_SAVEDGSTR2MONTH(p_FMonth INT, p_COMPID INT, p_FYear INT, p_TMonth INT, p_TYear INT)
+  SELECT DISTINCT RMONTH, RYEAR FROM M_GSTR2 WHERE COMPID = p_COMPID
+    AND RYEAR * 12 + RMONTH BETWEEN p_FYear * 12 + p_FMonth AND p_TYear * 12 + p_TMonth ORDER BY RYEAR, RMONTH$$
+-- p_MU 'M' merges the purchase p_VNO (replacing its merge); any other value undoes its merge.
+CREATE PROCEDURE M_GSTR2_MERGE(INOUT p_RetVal BIGINT, p_MU VARCHAR(10), p_VNO INT, p_MERGEDBY INT, p_Invoice_No VARCHAR(50),
+  p_O_Invoice_No VARCHAR(50), p_GST_NO VARCHAR(50), p_O_GST_NO VARCHAR(50), p_Invoice_Date DATETIME,
+  p_O_Invoice_Date DATETIME, p_TaxValue DECIMAL(18,2), p_O_TaxValue DECIMAL(18,2), p_SGST DECIMAL(18,2),
+  p_O_SGST DECIMAL(18,2), p_CGST DECIMAL(18,2), p_O_CGST DECIMAL(18,2), p_IGST DECIMAL(18,2), p_O_IGST DECIMAL(18,2),
+  p_CESS DECIMAL(18,2), p_O_CESS DECIMAL(18,2), p_VALUE DECIMAL(18,2), p_O_VALUE DECIMAL(18,2), p_MISMATCH VARCHAR(200),
+  p_CompID INT, p_YearId INT)
+BEGIN
+  DELETE FROM M_GSTR2_Merge WHERE VNO = p_VNO AND CompID = p_CompID;
+  IF p_MU = 'M' THEN
+    INSERT INTO M_GSTR2_Merge (VNO, MERGEDBY, Invoice_No, O_Invoice_No, GST_NO, O_GST_NO, Invoice_Date, O_Invoice_Date,
+      TaxValue, O_TaxValue, SGST, O_SGST, CGST, O_CGST, IGST, O_IGST, CESS, O_CESS, VALUE, O_VALUE, MISMATCH, CompID, YearId)
+    VALUES (p_VNO, p_MERGEDBY, p_Invoice_No, p_O_Invoice_No, p_GST_NO, p_O_GST_NO, p_Invoice_Date, p_O_Invoice_Date,
+      p_TaxValue, p_O_TaxValue, p_SGST, p_O_SGST, p_CGST, p_O_CGST, p_IGST, p_O_IGST, p_CESS, p_O_CESS, p_VALUE, p_O_VALUE,
+      p_MISMATCH, p_CompID, p_YearId);
+  END IF;
+  SET p_RetVal = ROW_COUNT();
+END$$
+-- The portal entries of the GSTIN and taxable value are reconciled with the purchase p_VNO on p_RCDATE (NULL clears it).
+CREATE PROCEDURE M_GSTR2_RECONSILATION_UPDATE(INOUT p_RetVal BIGINT, p_COMPCOE INT, p_VNO INT, p_GSTINNO VARCHAR(50),
+  p_TAXVALUE DECIMAL(18,2), p_RCDATE DATETIME)
+BEGIN
+  UPDATE M_GSTR2 SET VNO = p_VNO, RCDATE = p_RCDATE WHERE COMPID = p_COMPCOE AND GST_NO = p_GSTINNO AND TaxValue = p_TAXVALUE;
+  SET p_RetVal = ROW_COUNT();
+END$$
+-- Bank reconciliation: a NULL date clears it.
+CREATE PROCEDURE M_LEDGER_BRCDATE_UPDATE(INOUT p_RetVal BIGINT, p_CompId INT, p_VNO INT, p_BRCDATE DATETIME)
+BEGIN
+  UPDATE M_Ledger SET BRCDATE = p_BRCDATE WHERE V_id = p_VNO AND COMPCODE = p_CompId;
+  SET p_RetVal = ROW_COUNT();
+END$$
+-- All the year's vouchers naming the account (the bank) on either side.
+CREATE PROCEDURE M_LEDGER_RECONSILATION_UPDATE(INOUT p_RetVal BIGINT, p_COMPCOE INT, p_YEARID INT, p_ACCOUNT_ID INT,
+  p_RCDATE DATETIME)
+BEGIN
+  UPDATE M_Ledger SET BRCDATE = p_RCDATE
+  WHERE p_ACCOUNT_ID IN (ACCODE, CashBankCode) AND COMPCODE = p_COMPCOE AND YEARID = p_YEARID;
+  SET p_RetVal = ROW_COUNT();
+END$$
+-- p_mdl 'T': the year's transactions of the account (ACCODE); otherwise its vouchers.
+CREATE PROCEDURE M_TRANSACTIONLEDGER_RECONSILATION_UPDATE(INOUT p_RetVal BIGINT, p_COMPCOE INT, p_YEARID INT,
+  p_ACCOUNT_ID INT, p_mdl VARCHAR(10), p_RCDATE DATETIME)
+IF p_mdl = 'T' THEN
+  UPDATE M_Trans SET BRCDATE = p_RCDATE WHERE ACCODE = p_ACCOUNT_ID AND COMPCODE = p_COMPCOE AND YEARID = p_YEARID;
+  SET p_RetVal = ROW_COUNT();
+ELSE
+  CALL M_LEDGER_RECONSILATION_UPDATE(p_RetVal, p_COMPCOE, p_YEARID, p_ACCOUNT_ID, p_RCDATE);
+END IF$$
+-- p_mdl 'T': the transaction VNO; otherwise the voucher V_id = p_VNO.
+CREATE PROCEDURE M_DISPLAYINOUTSTANDING_UPDATE(INOUT p_RetVal BIGINT, p_COMPCOE INT, p_YEARID INT, p_VNO INT,
+  p_mdl VARCHAR(10), p_TF TINYINT(1))
+BEGIN
+  IF p_mdl = 'T' THEN
+    UPDATE M_Trans SET DISPLAYINOUTSTANDING = p_TF WHERE VNO = p_VNO AND COMPCODE = p_COMPCOE AND YEARID = p_YEARID;
+  ELSE
+    UPDATE M_Ledger SET DISPLAYINOUTSTANDING = p_TF WHERE V_id = p_VNO AND COMPCODE = p_COMPCOE AND YEARID = p_YEARID;
+  END IF;
+  SET p_RetVal = ROW_COUNT();
+END$$
+-- p_SearchParam is the year id. Every ledger's Debit and Credit: the year's entries on each side, as GetAccBalance sides them.
+CREATE PROCEDURE All_Update_Acc_Credit_Debit(INOUT p_RetVal BIGINT, p_SearchParam TEXT)
+BEGIN
+  UPDATE Acc_Ledger_Master a SET
+    Debit = (SELECT IFNULL(SUM(NETAMT), 0) FROM M_Trans WHERE ACCODE = a.Account_id AND YEARID = p_SearchParam
+      AND NOT `INOUT` <=> 'IN') + (SELECT IFNULL(SUM(AMOUNT), 0) FROM M_Ledger WHERE YEARID = p_SearchParam
+      AND a.Account_id = IF(PayRecType LIKE 'R%', CashBankCode, ACCODE)),
+    Credit = (SELECT IFNULL(SUM(NETAMT), 0) FROM M_Trans WHERE ACCODE = a.Account_id AND YEARID = p_SearchParam
+      AND `INOUT` <=> 'IN') + (SELECT IFNULL(SUM(AMOUNT), 0) FROM M_Ledger WHERE YEARID = p_SearchParam
+      AND a.Account_id = IF(PayRecType LIKE 'R%', ACCODE, CashBankCode));
+  SET p_RetVal = ROW_COUNT();
+END$$
+DELIMITER ;

@@ -63,4 +63,53 @@ BEGIN
   EXECUTE IMMEDIATE CONCAT('SELECT D_Ledger.* FROM D_Ledger JOIN M_Ledger ON M_Ledger.V_id = D_Ledger.V_id WHERE 1=1 ',
     IFNULL(p_SearchParam, ''), ' ORDER BY D_Ledger.DL_Id');
 END$$
+CREATE PROCEDURE M_Ledger_GetData(p_SearchParam TEXT)
+  EXECUTE IMMEDIATE CONCAT('SELECT M_Ledger.*, p.Account_Name PartyName, c.Account_Name CashBankName FROM M_Ledger
+    LEFT JOIN Acc_Ledger_Master p ON p.Account_id = M_Ledger.ACCODE LEFT JOIN Acc_Ledger_Master c ON c.Account_id = M_Ledger.CashBankCode
+    WHERE 1=1 ', IFNULL(p_SearchParam, ''), ' ORDER BY M_Ledger.EDATE, M_Ledger.TRANVNO')$$
+-- The last ten vouchers entered, newest first.
+CREATE PROCEDURE M_Ledger_RecentEntry(p_SearchParam TEXT)
+  EXECUTE IMMEDIATE CONCAT('SELECT M_Ledger.*, p.Account_Name PartyName FROM M_Ledger
+    LEFT JOIN Acc_Ledger_Master p ON p.Account_id = M_Ledger.ACCODE WHERE 1=1 ', IFNULL(p_SearchParam, ''),
+    ' ORDER BY M_Ledger.V_id DESC LIMIT 10')$$
+-- The vouchers with their parties, then the bills they settle.
+CREATE PROCEDURE GetVoucherPrint(p_SearchParam TEXT)
+BEGIN
+  EXECUTE IMMEDIATE CONCAT('SELECT M_Ledger.*, p.Account_Name PartyName, p.Address1, p.Address2, p.GST_TIN_NO,
+    c.Account_Name CashBankName FROM M_Ledger LEFT JOIN Acc_Ledger_Master p ON p.Account_id = M_Ledger.ACCODE
+    LEFT JOIN Acc_Ledger_Master c ON c.Account_id = M_Ledger.CashBankCode WHERE 1=1 ', IFNULL(p_SearchParam, ''),
+    ' ORDER BY M_Ledger.EDATE, M_Ledger.TRANVNO');
+  EXECUTE IMMEDIATE CONCAT('SELECT D_Ledger.*, t.EDATE BILLDATE, t.NETAMT BILLAMT FROM D_Ledger
+    JOIN M_Ledger ON M_Ledger.V_id = D_Ledger.V_id LEFT JOIN M_Trans t ON t.VNO = D_Ledger.BILLVNO WHERE 1=1 ',
+    IFNULL(p_SearchParam, ''), ' ORDER BY D_Ledger.DL_Id');
+END$$
+CREATE PROCEDURE Get_M_Ledger_VoucherNo(p_SearchParam TEXT)
+  EXECUTE IMMEDIATE CONCAT('SELECT IFNULL(MAX(TRANVNO), 0) + 1 FROM M_Ledger WHERE 1=1 ', IFNULL(p_SearchParam, ''))$$
+-- Cheque numbers used, latest first.
+CREATE PROCEDURE GetChequeNo(p_SearchParam TEXT)
+  EXECUTE IMMEDIATE CONCAT('SELECT V_id, TRANVNO, EDATE, CashBankCode, ChequeNo, BankName FROM M_Ledger
+    WHERE ChequeNo > '''' ', IFNULL(p_SearchParam, ''), ' ORDER BY EDATE DESC, V_id DESC')$$
+-- The party's bills up to p_PRDATE (purchases, 'IN', for a payment; sales for a receipt 'R...') and opening bills,
+-- less what vouchers other than p_V_Id (the one being edited) settled; those left to settle.
+CREATE PROCEDURE Get_Pending_Bill(p_V_Id INT, p_ACCODE INT, p_CompId INT, p_PR VARCHAR(10), p_PRDATE DATETIME)
+  SELECT b.*, BILLAMT - IFNULL((SELECT SUM(d.AMOUNT) FROM D_Ledger d JOIN M_Ledger v ON v.V_id = d.V_id
+    WHERE d.V_id <> p_V_Id AND d.BILLVNO = b.BILLVNO AND (b.BILLVNO > 0 OR (d.BILLNO = b.BILLNO AND v.ACCODE = p_ACCODE
+    AND v.COMPCODE = p_CompId))), 0) PENDING
+  FROM (SELECT VNO BILLVNO, BILLNO, EDATE BILLDATE, NETAMT BILLAMT FROM M_Trans WHERE ACCODE = p_ACCODE
+      AND COMPCODE = p_CompId AND EDATE <= p_PRDATE AND (`INOUT` <=> 'IN') = (p_PR NOT LIKE 'R%')
+    UNION ALL SELECT 0, BILLNO, BILLDATE, AMOUNT FROM Acc_Opening_Bill WHERE Account_id = p_ACCODE AND Comp_Id = p_CompId
+      AND BILLDATE <= p_PRDATE) b
+  HAVING PENDING > 0 ORDER BY BILLDATE, BILLVNO$$
+-- A removed transaction's bill leaves the vouchers that settled it.
+CREATE PROCEDURE M_Ledger_From_Transaction_Delete(INOUT p_RetVal BIGINT, p_VNO INT)
+BEGIN
+  DELETE FROM D_Ledger WHERE BILLVNO = p_VNO;
+  SET p_RetVal = ROW_COUNT();
+END$$
+-- Reopens the closed (locked) books of the year.
+CREATE PROCEDURE UNDO_BOOK_CLOSE(INOUT p_RetVal BIGINT, p_YEARID INT)
+BEGIN
+  UPDATE FinancialYear_Master SET LOCKDATE = NULL WHERE FYear_Id = p_YEARID;
+  SET p_RetVal = ROW_COUNT();
+END$$
 DELIMITER ;
