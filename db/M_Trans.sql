@@ -52,6 +52,19 @@ CREATE TABLE Barcode_Detail (
 CREATE TABLE Modify_Register (
   Id INT AUTO_INCREMENT PRIMARY KEY, COMPCODE INT, VNO INT, ModType VARCHAR(20), USERID INT, MDATE DATETIME,
   REMARK VARCHAR(500));
+-- GSTR-2 purchase data of the portal, by return month. _Dt_Detail columns in order: RMONTH, RYEAR, GST_NO,
+-- Invoice_No, Invoice_Date, TaxValue, SGST, CGST, IGST, CESS, VALUE. VNO and RCDATE: the purchase it was reconciled with, and when.
+CREATE TABLE M_GSTR2 (
+  Id INT AUTO_INCREMENT PRIMARY KEY, COMPID INT, YEARID INT, RMONTH INT, RYEAR INT, GST_NO VARCHAR(50), Invoice_No VARCHAR(50),
+  Invoice_Date DATETIME, TaxValue DECIMAL(18,2), SGST DECIMAL(18,2), CGST DECIMAL(18,2), IGST DECIMAL(18,2),
+  CESS DECIMAL(18,2), VALUE DECIMAL(18,2), VNO INT, RCDATE DATETIME);
+-- A purchase (VNO) merged with a portal entry of GSTR-2 though they differ: both sides' values (O_ the other).
+CREATE TABLE M_GSTR2_Merge (
+  Id INT AUTO_INCREMENT PRIMARY KEY, VNO INT, MERGEDBY INT, Invoice_No VARCHAR(50), O_Invoice_No VARCHAR(50),
+  GST_NO VARCHAR(50), O_GST_NO VARCHAR(50), Invoice_Date DATETIME, O_Invoice_Date DATETIME, TaxValue DECIMAL(18,2),
+  O_TaxValue DECIMAL(18,2), SGST DECIMAL(18,2), O_SGST DECIMAL(18,2), CGST DECIMAL(18,2), O_CGST DECIMAL(18,2),
+  IGST DECIMAL(18,2), O_IGST DECIMAL(18,2), CESS DECIMAL(18,2), O_CESS DECIMAL(18,2), VALUE DECIMAL(18,2),
+  O_VALUE DECIMAL(18,2), MISMATCH VARCHAR(200), CompID INT, YearId INT);
 
 DELIMITER $$
 -- Writes a transaction's lines and quantities anew; a line keeps its D_VNO by SRNO, so lines against it stay linked.
@@ -423,22 +436,6 @@ BEGIN
     LEFT JOIN M_City ON M_City.City_Id = Acc_Ledger_Master.City_Id
     LEFT JOIN M_State ON M_State.State_Id = Acc_Ledger_Master.State_Id', p_PartyStr, ' ORDER BY Acc_Ledger_Master.Account_Name');
 END$$
-DELIMITER ;
--- GSTR-2 purchase data of the portal, by return month. _Dt_Detail columns in order: RMONTH, RYEAR, GST_NO,
--- Invoice_No, Invoice_Date, TaxValue, SGST, CGST, IGST, CESS, VALUE. VNO and RCDATE: the purchase it was reconciled with, and when.
-CREATE TABLE M_GSTR2 (
-  Id INT AUTO_INCREMENT PRIMARY KEY, COMPID INT, YEARID INT, RMONTH INT, RYEAR INT, GST_NO VARCHAR(50), Invoice_No VARCHAR(50),
-  Invoice_Date DATETIME, TaxValue DECIMAL(18,2), SGST DECIMAL(18,2), CGST DECIMAL(18,2), IGST DECIMAL(18,2),
-  CESS DECIMAL(18,2), VALUE DECIMAL(18,2), VNO INT, RCDATE DATETIME);
--- A purchase (VNO) merged with a portal entry of GSTR-2 though they differ: both sides' values (O_ the other).
-CREATE TABLE M_GSTR2_Merge (
-  Id INT AUTO_INCREMENT PRIMARY KEY, VNO INT, MERGEDBY INT, Invoice_No VARCHAR(50), O_Invoice_No VARCHAR(50),
-  GST_NO VARCHAR(50), O_GST_NO VARCHAR(50), Invoice_Date DATETIME, O_Invoice_Date DATETIME, TaxValue DECIMAL(18,2),
-  O_TaxValue DECIMAL(18,2), SGST DECIMAL(18,2), O_SGST DECIMAL(18,2), CGST DECIMAL(18,2), O_CGST DECIMAL(18,2),
-  IGST DECIMAL(18,2), O_IGST DECIMAL(18,2), CESS DECIMAL(18,2), O_CESS DECIMAL(18,2), VALUE DECIMAL(18,2),
-  O_VALUE DECIMAL(18,2), MISMATCH VARCHAR(200), CompID INT, YearId INT);
-
-DELIMITER $$
 -- Numbers the book's bills 1, 2, ... in date order: BillNoSeries, and BILLNO as its prefix and number.
 CREATE PROCEDURE UPDATE_RENUMBERING(INOUT p_RetVal BIGINT, p_COMPID INT, p_YEARID INT, p_BOOKVNO INT)
 BEGIN
