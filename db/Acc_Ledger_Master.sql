@@ -132,11 +132,11 @@ END$$
 CREATE PROCEDURE GET_Opening_Balance_Detail(p_AccountId VARCHAR(4000), p_CompId INT, p_YearId INT)
   SELECT * FROM Acc_Opening_Bill WHERE FIND_IN_SET(Account_id, p_AccountId) AND Comp_Id = p_CompId AND YEARID = p_YearId$$
 -- Opening (Dr +, Cr -) plus the company's entries of the year: on a voucher ACCODE is debited and CashBankCode
--- credited, the reverse on a receipt (PayRecType 'R...'); a transaction's NETAMT credits the party (ACCODE) on an
--- 'IN' entry and debits it otherwise.
+-- credited, the reverse on a receipt (PayRecType 'R...'); a transaction's NETAMT debits the party (ACCODE) in a SALE
+-- book and credits it in a PURCHASE book (Book_Sign).
 CREATE PROCEDURE GetAccBalance(p_Account_id INT, p_CompId INT, p_YearId INT)
   SELECT Account_id, Opening, Opening + Entries Balance FROM (SELECT Account_id, IF(DrCr = 'Cr', -1, 1) * IFNULL(Op_Balance, 0) Opening,
-    (SELECT IFNULL(SUM(IF(`INOUT` = 'IN', -NETAMT, NETAMT)), 0) FROM M_Trans WHERE ACCODE = p_Account_id
+    (SELECT IFNULL(SUM(Book_Sign(BOOKVNO) * NETAMT), 0) FROM M_Trans WHERE ACCODE = p_Account_id
       AND COMPCODE = p_CompId AND YEARID = p_YearId)
     + (SELECT IFNULL(SUM(IF(PayRecType LIKE 'R%', -1, 1) * ((ACCODE = p_Account_id) - (CashBankCode = p_Account_id)) * AMOUNT), 0) FROM M_Ledger
       WHERE p_Account_id IN (ACCODE, CashBankCode) AND COMPCODE = p_CompId AND YEARID = p_YearId) Entries

@@ -98,13 +98,15 @@ CREATE PROCEDURE M_Item_GSTRATE_GetData(p_Item_Id INT, p_Date VARCHAR(30))
 CREATE PROCEDURE Get_RateFormula(p_QualityId INT, p_GstDate VARCHAR(30))
   SELECT i.Item_Id, i.Rate_Formula, i.Rate_Per, i.Cut, IFNULL(g.Gst, i.Gst) Gst, IFNULL(g.CESS, i.CESS) CESS FROM M_Item i
   LEFT JOIN M_Item_GST g ON g.Id = M_Item_GST_On(i.Item_Id, CAST(p_GstDate AS DATETIME)) WHERE i.Item_Id = p_QualityId$$
--- The company's items with the GST on p_GstDate and the stock: opening plus QTY of lines of 'IN' entries, less the others',
--- at the location, colour and size (0: any), leaving out line p_D_VNO (the one being edited). QualityId, BOOKVNO unused.
+-- The company's items with the GST on p_GstDate and the stock: opening plus QTY of lines of PURCHASE... books, less SALE...
+-- books' (Rpt_Out), at the location, colour and size (0: any), leaving out line p_D_VNO (the one being edited). QualityId,
+-- BOOKVNO unused.
 CREATE PROCEDURE POPup_Quality(p_SearchParam TEXT, p_CompId INT, p_QualityId INT, p_LocationId INT, p_ColorId INT,
   p_SizeId INT, p_D_VNO INT, p_BOOKVNO INT, p_GstDate VARCHAR(30))
   EXECUTE IMMEDIATE CONCAT('SELECT i.Item_Id, i.Item_Name, i.Item_Code, i.HSN_No, u.Unit_Name, i.Purchase_Rate, i.Sale_Rate,
-    IFNULL(g.Gst, i.Gst) Gst, IFNULL(g.CESS, i.CESS) CESS, IFNULL(i.Opn_Bal, 0) + (SELECT IFNULL(SUM(IF(m.`INOUT` = ''IN'',
-    d.QTY, -d.QTY)), 0) FROM D_Trans d JOIN M_Trans m ON m.VNO = d.TRANVNO WHERE d.QUALVNO = i.Item_Id AND m.COMPCODE = ?
+    IFNULL(g.Gst, i.Gst) Gst, IFNULL(g.CESS, i.CESS) CESS, IFNULL(i.Opn_Bal, 0) + (SELECT IFNULL(SUM(IF(Rpt_Out(b.Book_Type),
+    -d.QTY, d.QTY)), 0) FROM D_Trans d JOIN M_Trans m ON m.VNO = d.TRANVNO JOIN Book_Setting b ON b.BOOKVNO = m.BOOKVNO
+    WHERE Rpt_Out(b.Book_Type) IS NOT NULL AND d.QUALVNO = i.Item_Id AND m.COMPCODE = ?
     AND ? IN (0, m.LOCATVNO) AND ? IN (0, d.COLOVNO) AND ? IN (0, d.SIZEVNO) AND d.D_VNO <> ?) Stock
     FROM M_Item i LEFT JOIN M_Unit u ON u.Unit_Id = i.Unit_Id LEFT JOIN M_Item_GST g ON g.Id = M_Item_GST_On(i.Item_Id, ?)
     WHERE i.Company_Id = ? ', IFNULL(p_SearchParam, ''))

@@ -37,6 +37,10 @@ CREATE TABLE D_Trans_Qnty (
 -- this book's entries are brought in against. No BAL call writes it.
 CREATE TABLE Book_Setting (
   BOOKVNO INT AUTO_INCREMENT PRIMARY KEY, Book_Name VARCHAR(200), Book_Type VARCHAR(30), AGBOOKVNO INT, COMPCODE INT);
+-- What a bill of book p_Book posts to its party (ACCODE), by the book's type (M_Trans.INOUT tells nothing): 1 a SALE
+-- debits it with NETAMT, -1 a PURCHASE credits it, 0 any other book posts nothing.
+CREATE FUNCTION Book_Sign(p_Book INT) RETURNS INT READS SQL DATA
+  RETURN IFNULL((SELECT (Book_Type = 'SALE') - (Book_Type = 'PURCHASE') FROM Book_Setting WHERE BOOKVNO = p_Book), 0);
 -- Columns of a book's entry grid (Insert_Book_Design). _Dt_Detail columns in order: BOOKVNO, Column_Name, Caption,
 -- Visible, Width, Col_Order.
 CREATE TABLE Book_Design (
@@ -562,10 +566,10 @@ CREATE PROCEDURE All_Update_Acc_Credit_Debit(INOUT p_RetVal BIGINT, p_SearchPara
 BEGIN
   UPDATE Acc_Ledger_Master a SET
     Debit = (SELECT IFNULL(SUM(NETAMT), 0) FROM M_Trans WHERE ACCODE = a.Account_id AND YEARID = p_SearchParam
-      AND NOT `INOUT` <=> 'IN') + (SELECT IFNULL(SUM(AMOUNT), 0) FROM M_Ledger WHERE YEARID = p_SearchParam
+      AND Book_Sign(BOOKVNO) = 1) + (SELECT IFNULL(SUM(AMOUNT), 0) FROM M_Ledger WHERE YEARID = p_SearchParam
       AND a.Account_id = IF(PayRecType LIKE 'R%', CashBankCode, ACCODE)),
     Credit = (SELECT IFNULL(SUM(NETAMT), 0) FROM M_Trans WHERE ACCODE = a.Account_id AND YEARID = p_SearchParam
-      AND `INOUT` <=> 'IN') + (SELECT IFNULL(SUM(AMOUNT), 0) FROM M_Ledger WHERE YEARID = p_SearchParam
+      AND Book_Sign(BOOKVNO) = -1) + (SELECT IFNULL(SUM(AMOUNT), 0) FROM M_Ledger WHERE YEARID = p_SearchParam
       AND a.Account_id = IF(PayRecType LIKE 'R%', ACCODE, CashBankCode));
   SET p_RetVal = ROW_COUNT();
 END$$

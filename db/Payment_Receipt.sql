@@ -89,14 +89,14 @@ CREATE PROCEDURE Get_M_Ledger_VoucherNo(p_SearchParam TEXT)
 CREATE PROCEDURE GetChequeNo(p_SearchParam TEXT)
   EXECUTE IMMEDIATE CONCAT('SELECT V_id, TRANVNO, EDATE, CashBankCode, ChequeNo, BankName FROM M_Ledger
     WHERE ChequeNo > '''' ', IFNULL(p_SearchParam, ''), ' ORDER BY EDATE DESC, V_id DESC')$$
--- The party's bills up to p_PRDATE (purchases, 'IN', for a payment; sales for a receipt 'R...') and opening bills,
+-- The party's bills up to p_PRDATE (of PURCHASE books for a payment, SALE books for a receipt 'R...') and opening bills,
 -- less what vouchers other than p_V_Id (the one being edited) settled; those left to settle.
 CREATE PROCEDURE Get_Pending_Bill(p_V_Id INT, p_ACCODE INT, p_CompId INT, p_PR VARCHAR(10), p_PRDATE DATETIME)
   SELECT b.*, BILLAMT - IFNULL((SELECT SUM(d.AMOUNT) FROM D_Ledger d JOIN M_Ledger v ON v.V_id = d.V_id
     WHERE d.V_id <> p_V_Id AND d.BILLVNO = b.BILLVNO AND (b.BILLVNO > 0 OR (d.BILLNO = b.BILLNO AND v.ACCODE = p_ACCODE
     AND v.COMPCODE = p_CompId))), 0) PENDING
   FROM (SELECT VNO BILLVNO, BILLNO, EDATE BILLDATE, NETAMT BILLAMT FROM M_Trans WHERE ACCODE = p_ACCODE
-      AND COMPCODE = p_CompId AND EDATE <= p_PRDATE AND (`INOUT` <=> 'IN') = (p_PR NOT LIKE 'R%')
+      AND COMPCODE = p_CompId AND EDATE <= p_PRDATE AND Book_Sign(BOOKVNO) = IF(p_PR LIKE 'R%', 1, -1)
     UNION ALL SELECT 0, BILLNO, BILLDATE, AMOUNT FROM Acc_Opening_Bill WHERE Account_id = p_ACCODE AND Comp_Id = p_CompId
       AND BILLDATE <= p_PRDATE) b
   HAVING PENDING > 0 ORDER BY BILLDATE, BILLVNO$$

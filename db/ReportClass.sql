@@ -14,9 +14,6 @@ CREATE TABLE Polish_Assortment (Assort_Id INT AUTO_INCREMENT PRIMARY KEY, Lot_Id
   Shape_Id INT, Clarity_Id INT, Size_Id INT, Pcs INT, Carat DECIMAL(18,3), Rate DECIMAL(18,2));
 
 DELIMITER $$
--- 1 when v is in the comma list l, or l is empty (all).
-CREATE FUNCTION Rpt_In(v INT, l TEXT) RETURNS TINYINT DETERMINISTIC
-  RETURN IFNULL(l, '') = '' OR FIND_IN_SET(v, REPLACE(l, ' ', '')) > 0$$
 -- The Book_Type (SALE, PURCHASE, ...) of a transaction's book.
 CREATE FUNCTION Rpt_Book(p_Book INT) RETURNS VARCHAR(30) READS SQL DATA
   RETURN (SELECT Book_Type FROM Book_Setting WHERE BOOKVNO = p_Book)$$
@@ -24,14 +21,15 @@ CREATE FUNCTION Rpt_Book(p_Book INT) RETURNS VARCHAR(30) READS SQL DATA
 CREATE FUNCTION Rpt_Period(d DATETIME, t VARCHAR(20)) RETURNS VARCHAR(10) DETERMINISTIC
   RETURN DATE_FORMAT(d, CASE t WHEN 'Day' THEN '%Y-%m-%d' WHEN 'Year' THEN '%Y' ELSE '%Y-%m' END)$$
 
--- Postings into temporary Rpt_E, as GetAccBalance reads them: a transaction's NETAMT credits its party (ACCODE) on
--- an 'IN' entry and debits it otherwise; a voucher debits ACCODE and credits CashBankCode, the reverse on a receipt.
-CREATE PROCEDURE Rpt_Entries()
+-- Postings into temporary Rpt_E, as GetAccBalance reads them: a transaction's NETAMT debits its party (ACCODE) in a
+-- SALE book and credits it in a PURCHASE book (Book_Sign); a voucher debits ACCODE and credits CashBankCode, the reverse
+-- on a receipt.
+CREATE PROCEDURE Rpt_LedgerEntries()
 BEGIN
   DROP TEMPORARY TABLE IF EXISTS Rpt_E;
   CREATE TEMPORARY TABLE Rpt_E AS
   SELECT ACCODE Account_id, COMPCODE Comp_Id, EDATE, 'T' Kind, VNO Id, `INOUT` Type, BILLNO Bill_No,
-    IF(`INOUT` = 'IN', 0, NETAMT) Debit, IF(`INOUT` = 'IN', NETAMT, 0) Credit FROM M_Trans
+    IF(s > 0, NETAMT, 0) Debit, IF(s < 0, NETAMT, 0) Credit FROM (SELECT *, Book_Sign(BOOKVNO) s FROM M_Trans) t WHERE s <> 0
   UNION ALL SELECT IF(n = 1, ACCODE, CashBankCode), COMPCODE, EDATE, 'V', V_id, PayRecType, TRANVNO,
     IF((PayRecType LIKE 'R%') = (n = 2), AMOUNT, 0), IF((PayRecType LIKE 'R%') = (n = 1), AMOUNT, 0)
   FROM M_Ledger JOIN (SELECT 1 n UNION SELECT 2) k;
@@ -39,7 +37,7 @@ END$$
 -- @Rpt_Open: the ledger's opening balance (Dr +, Cr -) plus its entries before p_From.
 CREATE PROCEDURE Rpt_Open(p_Ledger INT, p_From DATETIME)
 BEGIN
-  CALL Rpt_Entries();
+  CALL Rpt_LedgerEntries();
   SET @Rpt_Open = IFNULL((SELECT IF(DrCr = 'Cr', -1, 1) * IFNULL(Op_Balance, 0) FROM Acc_Ledger_Master WHERE Account_id = p_Ledger), 0)
     + (SELECT IFNULL(SUM(Debit - Credit), 0) FROM Rpt_E WHERE Account_id = p_Ledger AND DATE(EDATE) < DATE(p_From));
 END$$
@@ -75,7 +73,7 @@ END$$
 -- period's debits and credits (entries of those branches) and its closing (Dr +, Cr -).
 CREATE PROCEDURE Get_AccountLedgerSummaryReport(p_BRANCH_ID TEXT, p_GROUP_ID TEXT, p_FROM_DATE DATETIME, p_TO_DATE DATETIME)
 BEGIN
-  CALL Rpt_Entries();
+  CALL Rpt_LedgerEntries();
   SELECT *, Opening + Debit - Credit Closing FROM (
     SELECT a.Account_id, a.Account_Name, a.Group_Id, IF(a.DrCr = 'Cr', -1, 1) * IFNULL(a.Op_Balance, 0)
       + IFNULL(SUM(IF(DATE(e.EDATE) < DATE(p_FROM_DATE), e.Debit - e.Credit, 0)), 0) Opening,
@@ -95,7 +93,7 @@ CREATE PROCEDURE Get_CashBankSummary(p_From_Date DATETIME, p_To_Date DATETIME, p
 
 -- Transactions of the branches into temporary Rpt_B: Kind their Book_Type, what vouchers settled of them
 -- (D_Ledger.BILLVNO) and what is pending.
-CREATE PROCEDURE Rpt_Bills(p_Branch TEXT)
+CREATE PROCEDURE Rpt_BranchBills(p_Branch TEXT)
 BEGIN
   DROP TEMPORARY TABLE IF EXISTS Rpt_B;
   CREATE TEMPORARY TABLE Rpt_B AS
@@ -108,13 +106,13 @@ END$$
 -- Pending sale and purchase bills due by Due_Date.
 CREATE PROCEDURE Get_PaymentInfoDashboardData(p_Branch_Id TEXT, p_Due_Date DATETIME)
 BEGIN
-  CALL Rpt_Bills(p_Branch_Id);
+  CALL Rpt_BranchBills(p_Branch_Id);
   SELECT * FROM Rpt_B WHERE Kind IN ('SALE', 'PURCHASE') AND Pending <> 0 AND DATE(DUEDATE) <= DATE(p_Due_Date) ORDER BY DUEDATE, VNO;
 END$$
 -- Overdue pending bills of the books of Book_Type Voucher_Type (SALE, PURCHASE) with the days they are overdue.
 CREATE PROCEDURE Get_PurchasePartyInterestReport(p_Voucher_Type VARCHAR(20), p_Branch_Id TEXT)
 BEGIN
-  CALL Rpt_Bills(p_Branch_Id);
+  CALL Rpt_BranchBills(p_Branch_Id);
   SELECT *, DATEDIFF(CURDATE(), DUEDATE) Days FROM Rpt_B WHERE Kind = p_Voucher_Type AND Pending <> 0
     AND DATE(DUEDATE) < CURDATE() ORDER BY Party_Name, DUEDATE;
 END$$
@@ -149,33 +147,34 @@ CREATE PROCEDURE Get_SaleYTDData(p_Branch_Id TEXT)
     AND EDATE >= MAKEDATE(YEAR(CURDATE()) - (MONTH(CURDATE()) < 4), 1) + INTERVAL 3 MONTH
   GROUP BY Month ORDER BY Month$$
 
--- Stock of each item of the branches into temporary Rpt_I: its opening, lines of PURCHASE books in, of SALE books out.
-CREATE PROCEDURE Rpt_Stock(p_Branch TEXT)
+-- Stock of each item of the branches into temporary Rpt_I: its opening, lines of PURCHASE... books in, of SALE... books
+-- out (Rpt_Out).
+CREATE PROCEDURE Rpt_BranchStock(p_Branch TEXT)
 BEGIN
   DROP TEMPORARY TABLE IF EXISTS Rpt_I;
   CREATE TEMPORARY TABLE Rpt_I AS SELECT *, Opening + Inward - Outward Closing FROM (
     SELECT i.Item_Id, i.Item_Name, i.Item_Group_Id, IFNULL(i.Opn_Bal, 0) Opening,
-      IFNULL(SUM(IF(m.Bt = 'PURCHASE', m.QTY, 0)), 0) Inward, IFNULL(SUM(IF(m.Bt = 'SALE', m.QTY, 0)), 0) Outward
+      IFNULL(SUM(IF(Rpt_Out(m.Bt) = 0, m.QTY, 0)), 0) Inward, IFNULL(SUM(IF(Rpt_Out(m.Bt) = 1, m.QTY, 0)), 0) Outward
     FROM M_Item i LEFT JOIN (SELECT d.QUALVNO, d.QTY, Rpt_Book(t.BOOKVNO) Bt FROM D_Trans d
       JOIN M_Trans t ON t.VNO = d.TRANVNO WHERE Rpt_In(t.COMPCODE, p_Branch)) m ON m.QUALVNO = i.Item_Id
     WHERE Rpt_In(i.Company_Id, p_Branch) GROUP BY i.Item_Id) s;
 END$$
 CREATE PROCEDURE Get_StockDashboardData(p_Branch_Id TEXT)
 BEGIN
-  CALL Rpt_Stock(p_Branch_Id);
+  CALL Rpt_BranchStock(p_Branch_Id);
   SELECT * FROM Rpt_I ORDER BY Item_Name;
 END$$
 -- The same stock by item group.
 CREATE PROCEDURE Get_StockSummaryDashboardData(p_Branch_Id TEXT)
 BEGIN
-  CALL Rpt_Stock(p_Branch_Id);
+  CALL Rpt_BranchStock(p_Branch_Id);
   SELECT s.Item_Group_Id, g.Item_Group_Name, SUM(Opening) Opening, SUM(Inward) Inward, SUM(Outward) Outward,
     SUM(Closing) Closing FROM Rpt_I s LEFT JOIN M_Item_Group g ON g.Item_Group_Id = s.Item_Group_Id
   GROUP BY s.Item_Group_Id, g.Item_Group_Name ORDER BY g.Item_Group_Name;
 END$$
 CREATE PROCEDURE Get_StockDashboardGraphData(p_Branch_Id INT, p_Type VARCHAR(20))
-  SELECT Rpt_Period(t.EDATE, p_Type) Period, SUM(IF(b.Book_Type = 'PURCHASE', d.QTY, 0)) Inward,
-    SUM(IF(b.Book_Type = 'SALE', d.QTY, 0)) Outward FROM D_Trans d JOIN M_Trans t ON t.VNO = d.TRANVNO
+  SELECT Rpt_Period(t.EDATE, p_Type) Period, SUM(IF(Rpt_Out(b.Book_Type) = 0, d.QTY, 0)) Inward,
+    SUM(IF(Rpt_Out(b.Book_Type) = 1, d.QTY, 0)) Outward FROM D_Trans d JOIN M_Trans t ON t.VNO = d.TRANVNO
     JOIN Book_Setting b ON b.BOOKVNO = t.BOOKVNO WHERE t.COMPCODE = p_Branch_Id GROUP BY Period ORDER BY Period$$
 
 -- Rough lots of the branches: purchased, issued to manufacturing, in stock.

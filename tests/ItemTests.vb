@@ -19,11 +19,11 @@ Public Class ItemTests
             .Rate_Formula = "QTY*RATE", .Is_Active = True, ._Dt_Detail = rates}
     End Function
 
-    ' A transaction line of the item for party 6001 in book 6001, written with SQL; returns its D_VNO.
-    Private Shared Function Line(item As Integer, inout As String, qty As Decimal, rate As Decimal, remark As String) As Integer
-        Dim p = {New SqlParameter("@io", inout), New SqlParameter("@i", item), New SqlParameter("@q", qty),
+    ' A transaction line of the item for party 6001 in the book, written with SQL; returns its D_VNO.
+    Private Shared Function Line(item As Integer, book As Integer, qty As Decimal, rate As Decimal, remark As String) As Integer
+        Dim p = {New SqlParameter("@b", book), New SqlParameter("@i", item), New SqlParameter("@q", qty),
             New SqlParameter("@r", rate), New SqlParameter("@m", remark)}
-        SqlHelper.ExecuteNonQuery(SqlHelper.GetConnection, CommandType.Text, "INSERT INTO M_Trans (`INOUT`, BOOKVNO, ACCODE, COMPCODE, YEARID) VALUES (@io, 6001, 6001, 6001, 1)", p)
+        SqlHelper.ExecuteNonQuery(SqlHelper.GetConnection, CommandType.Text, "INSERT INTO M_Trans (BOOKVNO, ACCODE, COMPCODE, YEARID) VALUES (@b, 6001, 6001, 1)", p)
         SqlHelper.ExecuteNonQuery(SqlHelper.GetConnection, CommandType.Text, "INSERT INTO D_Trans (TRANVNO, QUALVNO, QTY, RATE, REMARK1) SELECT MAX(VNO), @i, @q, @r, @m FROM M_Trans WHERE COMPCODE = 6001", p)
         Return CInt(CommonTests.Query("SELECT MAX(D_VNO) FROM D_Trans").Rows(0)(0))
     End Function
@@ -82,7 +82,8 @@ Public Class ItemTests
         Assert.Equal(1, M_Item.POPup_QualityGROUP(" AND Item_Group_Name='Q" & Tag & "'").Rows.Count)
         Dim id As Integer = CInt(New M_Item().Insert(NewItem("P" & Tag, Rates(#1/1/2022#, 12D))))
         Assert.Equal(1, M_Item.GetUQC("").Select("UQC_Name='U" & Tag & "'").Length)
-        Line(id, "IN", 7D, 1D, "") : Dim sold As Integer = Line(id, "OUT", 3D, 1D, "")
+        Dim pur As Integer = CInt(CommonTests.Query("INSERT INTO Book_Setting (Book_Type) VALUES ('PURCHASE'), ('SALE'); SELECT LAST_INSERT_ID()").Rows(0)(0))
+        Line(id, pur, 7D, 1D, "") : Dim sold As Integer = Line(id, pur + 1, 3D, 1D, "")
         Dim r As DataRow = M_Item.POPup_Quality(" AND i.Item_Id=" & id, 0, 0, 0, 0, 0, 0, "2022-06-01").Rows(0)
         Assert.Equal(12D, CDec(r("Gst")))
         Assert.Equal(14D, CDec(r("Stock")))
@@ -93,7 +94,7 @@ Public Class ItemTests
     <Fact>
     Public Sub PartyLastDetailIsTheLatestLine()
         Dim id As Integer = CInt(New M_Item().Insert(NewItem("L" & Tag, Rates())))
-        Line(id, "OUT", 1D, 100D, "old") : Line(id, "OUT", 1D, 120D, "new")
+        Line(id, 6001, 1D, 100D, "old") : Line(id, 6001, 1D, 120D, "new")
         Dim r As DataRow = M_Item.GetPartyLast_Detail(6001, id, 6001).Rows(0)
         Assert.Equal(120D, CDec(r("RATE")))
         Assert.Equal("new", r("REMARK1"))

@@ -23,11 +23,11 @@ Public Class LedgerTests
         Return CInt(New Acc_Ledger_Master().Insert(Model(name, op, drCr, inAll)))
     End Function
 
-    ' An entry written with SQL until the transaction calls come: a sale bill of the party, or a voucher.
+    ' An entry written with SQL until the transaction calls come: a sale bill of the party (in a SALE book), or a voucher.
     Private Shared Sub Entry(sql As String, comp As Integer, acc As Integer, amt As Decimal)
         SqlHelper.ExecuteNonQuery(SqlHelper.GetConnection, CommandType.Text, sql, New SqlParameter("@c", comp), New SqlParameter("@a", acc), New SqlParameter("@m", amt))
     End Sub
-    Private Const Sale As String = "INSERT INTO M_Trans (`INOUT`, ACCODE, BROKACCODE1, NETAMT, COMPCODE, YEARID) VALUES ('OUT', @a, @a, @m, @c, 1)"
+    Private Const Sale As String = "INSERT INTO Book_Setting (Book_Type) VALUES ('SALE'); INSERT INTO M_Trans (BOOKVNO, ACCODE, BROKACCODE1, NETAMT, COMPCODE, YEARID) VALUES (LAST_INSERT_ID(), @a, @a, @m, @c, 1)"
     Private Const Receipt As String = "INSERT INTO M_Ledger (PayRecType, ACCODE, CashBankCode, AMOUNT, COMPCODE, YEARID) VALUES ('R', @a, 0, @m, @c, 1)"
 
     Private Shared Function Balance(acc As Integer) As Decimal

@@ -137,10 +137,10 @@ Public Class ReportTests
         Entries(party, bank)
         Bill(sale, party, #7/1/2021#, 70D)
         Use(10002) : Bill(sale, party, #5/1/2021#, 500D) : Voucher("P", bank, party, #5/2/2021#, 1000D) : Use(B)
-        Assert.Equal({60D, 60D, 250D, -130D}, Nums(ReportClass.Get_AccountLedgerSummaryReport("10001", grp.ToString(), A1, J30), "Opening", "Debit", "Credit", "Closing"))
+        Assert.Equal({140D, 60D, 250D, -50D}, Nums(ReportClass.Get_AccountLedgerSummaryReport("10001", grp.ToString(), A1, J30), "Opening", "Debit", "Credit", "Closing"))
         Dim both = Nums(ReportClass.Get_AccountLedgerSummaryReport("10001,10002", grp.ToString(), A1, J30), "Debit", "Credit", "Closing")
         Dim m = ReportClass.Get_LedgerMonthlySummary(party, A1, J30).Tables(0)
-        Assert.Equal({1060D, 750D, 370D}, both)
+        Assert.Equal({1560D, 250D, 1450D}, both)
         Assert.Equal(both, {m.Compute("SUM(Debit)", ""), m.Compute("SUM(Credit)", ""), m.Rows(m.Rows.Count - 1)("Closing")}.Select(Function(x) CDec(x)))
         Assert.Equal({2D, 0D, 1D}, {ReportClass.Get_SalesInfoDashboardData("10001", #1/1/2021#, #12/31/2021#), ReportClass.Get_SalesInfoDashboardData("10001", A1, J30),
             ReportClass.Get_SalesInfoDashboardData("10001,10002", A1, J30)}.Select(Function(x) Nums(x, "Bills")(0)))
