@@ -1,6 +1,21 @@
 Public Class CommonTests
-    Friend Shared Function Query(sql As String, ParamArray params() As SqlParameter) As DataTable
-        Return SqlHelper.ExecuteDataset(SqlHelper.GetConnection, CommandType.Text, sql, params).Tables(0)
+    ' SQL of the tests themselves: each value is bound as @p0, @p1, ... unless it is a SqlParameter already.
+    Private Shared Function Params(values() As Object) As SqlParameter()
+        Return values.Select(Function(v, i) If(TypeOf v Is SqlParameter, CType(v, SqlParameter), New SqlParameter("@p" & i, v))).ToArray()
+    End Function
+
+    ' The first result set, Nothing where the SQL gives none.
+    Friend Shared Function Query(sql As String, ParamArray values() As Object) As DataTable
+        Return SqlHelper.ExecuteDataset(SqlHelper.GetConnection, CommandType.Text, sql, Params(values)).Tables.Cast(Of DataTable).FirstOrDefault()
+    End Function
+
+    Friend Shared Sub Execute(sql As String, ParamArray values() As Object)
+        SqlHelper.ExecuteNonQuery(SqlHelper.GetConnection, CommandType.Text, sql, Params(values))
+    End Sub
+
+    ' Runs an INSERT and gives the id it made.
+    Friend Shared Function NewId(sql As String, ParamArray values() As Object) As Integer
+        Return CInt(Query(sql & "; SELECT LAST_INSERT_ID()", values).Rows(0)(0))
     End Function
 
     <Fact>

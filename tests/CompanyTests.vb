@@ -1,20 +1,8 @@
 ' Companies, years, users, login, rights, settings, mail and database upkeep (companies 5001-5099).
 Public Class CompanyTests
-    Private Shared Function Q(sql As String, ParamArray v() As Object) As DataTable
-        Return SqlHelper.ExecuteDataset(SqlHelper.GetConnection, CommandType.Text, sql, Ps(v)).Tables(0)
-    End Function
-
-    Private Shared Sub X(sql As String, ParamArray v() As Object)
-        SqlHelper.ExecuteNonQuery(SqlHelper.GetConnection, CommandType.Text, sql, Ps(v))
-    End Sub
-
-    Private Shared Function Ps(v() As Object) As SqlParameter()
-        Return v.Select(Function(x, i) New SqlParameter("@p" & i, x)).ToArray()
-    End Function
-
     Public Sub New()
         ' Company_Master ids come from AUTO_INCREMENT: keep them in this class's range.
-        X("ALTER TABLE Company_Master AUTO_INCREMENT = 5001")
+        CommonTests.Execute("ALTER TABLE Company_Master AUTO_INCREMENT = 5001")
         CommonDAL.gCompId = 5001 : CommonDAL.gYearId = 5001 : CommonDAL.gLogId = 0
     End Sub
 
@@ -31,14 +19,14 @@ Public Class CompanyTests
         Dim c = NewCompany("Co5001 Textiles", {1, 2, 3})
         c.Comp_Id = CInt(New Company_Master().Insert(c))
         Assert.InRange(c.Comp_Id, 5001, Integer.MaxValue)
-        Assert.Equal(New Byte() {1, 2, 3}, Q("SELECT Company_Logo FROM Company_Master WHERE Comp_Id=@p0", c.Comp_Id).Rows(0)(0))
+        Assert.Equal(New Byte() {1, 2, 3}, CommonTests.Query("SELECT Company_Logo FROM Company_Master WHERE Comp_Id=@p0", c.Comp_Id).Rows(0)(0))
         c.Comp_Name = "Co5001 Renamed" : c.Company_Logo = {9, 8}
         Assert.Equal(c.Comp_Id, New Company_Master().Update(c))
         Dim row = Company_Master.GetDataTable(" AND Comp_Id=" & c.Comp_Id).Rows(0)
         Assert.Equal("Co5001 Renamed", row("Comp_Name"))
         Assert.Equal(New Byte() {9, 8}, row("Company_Logo"))
         Assert.Equal(1, Company_Master.Delete(c.Comp_Id))
-        Assert.Equal(0, Q("SELECT 1 FROM Company_Master WHERE Comp_Id=@p0", c.Comp_Id).Rows.Count)
+        Assert.Equal(0, CommonTests.Query("SELECT 1 FROM Company_Master WHERE Comp_Id=@p0", c.Comp_Id).Rows.Count)
     End Sub
 
     <Fact>
@@ -51,11 +39,11 @@ Public Class CompanyTests
         Assert.Equal(0, cm.CheckDefaultEntry())
         Assert.Equal(0, cm.ByDefaultEntry())
         Assert.Equal(0, cm.ByDefaultTDSLEDGER())
-        Assert.Equal(17, Q("SELECT 1 FROM M_LedgerGroupMaster WHERE Company_Id=@p0", id).Rows.Count)
-        Dim cash = Q("SELECT g.LedgerGroup_Name FROM Acc_Ledger_Master a JOIN M_LedgerGroupMaster g ON g.LedgerGroup_Id=a.Group_Id WHERE a.Comp_Id=@p0 AND a.Account_Name='Cash'", id)
+        Assert.Equal(17, CommonTests.Query("SELECT 1 FROM M_LedgerGroupMaster WHERE Company_Id=@p0", id).Rows.Count)
+        Dim cash = CommonTests.Query("SELECT g.LedgerGroup_Name FROM Acc_Ledger_Master a JOIN M_LedgerGroupMaster g ON g.LedgerGroup_Id=a.Group_Id WHERE a.Comp_Id=@p0 AND a.Account_Name='Cash'", id)
         Assert.Equal("Cash-in-Hand", cash.Rows(0)(0))
-        Assert.Equal(3, Q("SELECT 1 FROM Acc_Ledger_Master WHERE Comp_Id=@p0", id).Rows.Count)
-        X("DELETE FROM Acc_Ledger_Master WHERE Comp_Id=@p0; DELETE FROM M_LedgerGroupMaster WHERE Company_Id=@p0", id)
+        Assert.Equal(3, CommonTests.Query("SELECT 1 FROM Acc_Ledger_Master WHERE Comp_Id=@p0", id).Rows.Count)
+        CommonTests.Execute("DELETE FROM Acc_Ledger_Master WHERE Comp_Id=@p0; DELETE FROM M_LedgerGroupMaster WHERE Company_Id=@p0", id)
         Company_Master.Delete(id)
     End Sub
 
@@ -74,7 +62,7 @@ Public Class CompanyTests
         Assert.Equal(0, M_Trans.GET_NEXT_PRV_YEARID(1, "2091-04-01", "2092-03-31"))
         Dim y3 = NewYear(5011, New Date(If(Today.Month < 4, Today.Year - 1, Today.Year), 4, 1))
         y3.FYear_Id = CInt(fy.Insert(y3))
-        Dim def = Q("SELECT FromDate, ToDate FROM FinancialYear_Master WHERE FYear_Id=@p0", M_User.DEFAULT_FINANCIAL_YEAR()).Rows(0)
+        Dim def = CommonTests.Query("SELECT FromDate, ToDate FROM FinancialYear_Master WHERE FYear_Id=@p0", M_User.DEFAULT_FINANCIAL_YEAR()).Rows(0)
         Assert.InRange(Today, CDate(def(0)), CDate(def(1)))
         For Each y In {y1, y2, y3}
             Assert.Equal(1, FinancialYear_Master.Delete(y.FYear_Id))
@@ -92,7 +80,7 @@ Public Class CompanyTests
     End Sub
 
     Private Shared Function NewUser(name As String, active As Boolean) As Long
-        X("DELETE FROM M_Users WHERE User_Name=@p0", name)
+        CommonTests.Execute("DELETE FROM M_Users WHERE User_Name=@p0", name)
         Return New M_User().Insert(New Model.M_User_Model With {.User_Name = name, .Password = "Pass5001", .IsActive = active, .Comp_Id = 5001, .Level_Id = 1})
     End Function
 
@@ -180,15 +168,15 @@ Public Class CompanyTests
     <Fact>
     Public Sub BulkMailHistoryIsRecorded()
         Dim id = New SendBulkMailHistory().Insert(New Model.SendBulkMailHistory_Model With {.FromEmailId = "a5001@x.in", .ToEmailId = "b@y.in", .MailSubject = "Bill", .MailStatus = "Sent", .UserId = 5001})
-        Assert.Equal("Bill", Q("SELECT MailSubject FROM SendBulkMailHistory WHERE Mail_Id=@p0", id).Rows(0)(0))
+        Assert.Equal("Bill", CommonTests.Query("SELECT MailSubject FROM SendBulkMailHistory WHERE Mail_Id=@p0", id).Rows(0)(0))
     End Sub
 
     <Fact>
     Public Sub BackupCopiesTheTablesAndItsNameIsRecorded()
         Assert.Equal(1, M_User.DBBackup())
-        Dim bk = Q("SELECT SCHEMA_NAME FROM information_schema.SCHEMATA WHERE SCHEMA_NAME LIKE CONCAT(DATABASE(), '\_bk%') ORDER BY 1 DESC").Rows(0)(0)
-        Assert.Equal(32, CInt(Q("SELECT COUNT(*) FROM `" & bk & "`.Form_Master").Rows(0)(0)))
-        X("DROP DATABASE `" & bk & "`")
+        Dim bk = CommonTests.Query("SELECT SCHEMA_NAME FROM information_schema.SCHEMATA WHERE SCHEMA_NAME LIKE CONCAT(DATABASE(), '\_bk%') ORDER BY 1 DESC").Rows(0)(0)
+        Assert.Equal(32, CInt(CommonTests.Query("SELECT COUNT(*) FROM `" & bk & "`.Form_Master").Rows(0)(0)))
+        CommonTests.Execute("DROP DATABASE `" & bk & "`")
         Dim id = M_Trans.DATABASEEXPORTUPDATE("5001", "2090-04-01", "2091-03-31", "bk5001a")
         Assert.Equal(id, M_Trans.DATABASEEXPORTUPDATE("5001", "2090-04-01", "2091-03-31", "bk5001b"))
         Assert.Equal("bk5001b", Company_Master.GetBACKUPDBNAMElist("").Select("Backup_Id=" & id)(0)("BackupDbName"))
@@ -197,15 +185,15 @@ Public Class CompanyTests
 
     <Fact>
     Public Sub ImportCopiesTheRowsOfImpgainAndUndoRemovesThem()
-        X("DELETE FROM MailConfiguration WHERE ConfigId=5090; DROP DATABASE IF EXISTS IMPGAIN; CREATE DATABASE IMPGAIN; " &
+        CommonTests.Execute("DELETE FROM MailConfiguration WHERE ConfigId=5090; DROP DATABASE IF EXISTS IMPGAIN; CREATE DATABASE IMPGAIN; " &
           "CREATE TABLE IMPGAIN.MailConfiguration LIKE MailConfiguration; INSERT INTO IMPGAIN.MailConfiguration (ConfigId, SenderMailId) VALUES (5090, 'imp5001')")
         Assert.Equal(1, Company_Master.Getimpdblist("").Select("DbName='impgain'").Length)
         Assert.Equal(1, Company_Master.IMPORTDATABASE("", "", "", "imp5001"))
-        Assert.Equal("imp5001", Q("SELECT SenderMailId FROM MailConfiguration WHERE ConfigId=5090").Rows(0)(0))
+        Assert.Equal("imp5001", CommonTests.Query("SELECT SenderMailId FROM MailConfiguration WHERE ConfigId=5090").Rows(0)(0))
         Assert.Equal(0, Company_Master.Getimpdblist("").Select("DbName='impgain'").Length)
         Assert.Equal(1, Company_Master.GetUndoimpdblist("").Select("ImpDbName='imp5001'").Length)
         Assert.Equal(1, Company_Master.UNDO_IMPORT_DATABASE("imp5001"))
-        Assert.Equal(0, Q("SELECT 1 FROM MailConfiguration WHERE ConfigId=5090").Rows.Count)
+        Assert.Equal(0, CommonTests.Query("SELECT 1 FROM MailConfiguration WHERE ConfigId=5090").Rows.Count)
         Assert.Equal(0, Company_Master.GetUndoimpdblist("").Select("ImpDbName='imp5001'").Length)
     End Sub
 

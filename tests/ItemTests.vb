@@ -82,7 +82,7 @@ Public Class ItemTests
         Assert.Equal(1, M_Item.POPup_QualityGROUP(" AND Item_Group_Name='Q" & Tag & "'").Rows.Count)
         Dim id As Integer = CInt(New M_Item().Insert(NewItem("P" & Tag, Rates(#1/1/2022#, 12D))))
         Assert.Equal(1, M_Item.GetUQC("").Select("UQC_Name='U" & Tag & "'").Length)
-        Dim pur As Integer = CInt(CommonTests.Query("INSERT INTO Book_Setting (Book_Type) VALUES ('PURCHASE'), ('SALE'); SELECT LAST_INSERT_ID()").Rows(0)(0))
+        Dim pur As Integer = CommonTests.NewId("INSERT INTO Book_Setting (Book_Type) VALUES ('PURCHASE'), ('SALE')")
         Line(id, pur, 7D, 1D, "") : Dim sold As Integer = Line(id, pur + 1, 3D, 1D, "")
         Dim r As DataRow = M_Item.POPup_Quality(" AND i.Item_Id=" & id, 0, 0, 0, 0, 0, 0, "2022-06-01").Rows(0)
         Assert.Equal(12D, CDec(r("Gst")))

@@ -2,8 +2,7 @@ Public Class LayoutTests
     Private ReadOnly FormName As String = "frm" & Guid.NewGuid().ToString("N")
 
     Private Shared Function NewUser(fullName As String) As Integer
-        SqlHelper.ExecuteNonQuery(SqlHelper.GetConnection, CommandType.Text, "INSERT INTO M_Users (User_Name, Full_Name, IsActive) VALUES (@n, @n, 1)", New SqlParameter("@n", fullName))
-        Return CInt(CommonTests.Query("SELECT MAX(UserID) FROM M_Users WHERE Full_Name=@n", New SqlParameter("@n", fullName)).Rows(0)(0))
+        Return CommonTests.NewId("INSERT INTO M_Users (User_Name, Full_Name, IsActive) VALUES (@p0, @p0, 1)", fullName)
     End Function
 
     Private Sub Save(user As Integer, name As String, isShared As Boolean, isDefault As Boolean, bytes As Byte())

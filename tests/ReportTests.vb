@@ -7,21 +7,14 @@ Public Class ReportTests
         Use(B)
         For Each t As String In {"M_Trans WHERE COMPCODE", "M_Ledger WHERE COMPCODE", "M_Item WHERE Company_Id", "Branch_Stock WHERE Branch_Id",
                 "Rough_Purchase WHERE Branch_Id", "Polish_Assortment WHERE Branch_Id"}
-            Q("DELETE FROM " & t & " BETWEEN 10001 AND 10099")
+            CommonTests.Query("DELETE FROM " & t & " BETWEEN 10001 AND 10099")
         Next
-        Q("DELETE FROM Assort_InOut WHERE YEAR(Assort_Date)=2091")
+        CommonTests.Query("DELETE FROM Assort_InOut WHERE YEAR(Assort_Date)=2091")
     End Sub
 
     Private Shared Sub Use(comp As Integer)
         CommonDAL.gCompId = comp : CommonDAL.gYearId = 1 : CommonDAL.gLogId = 1
     End Sub
-    Private Shared Function Q(sql As String, ParamArray v() As Object) As DataTable
-        Dim ds = SqlHelper.ExecuteDataset(SqlHelper.GetConnection, CommandType.Text, sql, v.Select(Function(x, i) New SqlParameter("@p" & i, x)).ToArray())
-        Return If(ds.Tables.Count > 0, ds.Tables(0), Nothing)
-    End Function
-    Private Shared Function Id(sql As String, ParamArray v() As Object) As Integer
-        Return CInt(Q(sql & "; SELECT LAST_INSERT_ID()", v).Rows(0)(0))
-    End Function
     ' Row i of a DataTable or of a DataSet's table t; its columns as numbers.
     Private Shared Function R(x As Object, Optional i As Integer = 0, Optional t As Integer = 0) As DataRow
         Return If(TypeOf x Is DataSet, x.Tables(t), x).Rows(i)
@@ -39,7 +32,7 @@ Public Class ReportTests
             .Op_Balance = op, .DrCr = "Dr", .OpBalDate = A1, .AccLockDate = A1, .Active = True}))
     End Function
     Private Shared Function Book(type As String) As Integer
-        Return Id("INSERT INTO Book_Setting (Book_Name, Book_Type, COMPCODE) VALUES (@p0, @p0, 10001)", type)
+        Return CommonTests.NewId("INSERT INTO Book_Setting (Book_Name, Book_Type, COMPCODE) VALUES (@p0, @p0, 10001)", type)
     End Function
     ' A bill, due 30 days on, with one line of qty of the item where given.
     Private Shared Function Bill(bk As Integer, party As Integer, d As Date, net As Decimal, Optional item As Integer = 0, Optional qty As Decimal = 0, Optional broker As Integer = 0) As Integer
@@ -108,24 +101,24 @@ Public Class ReportTests
 
     <Fact>
     Public Sub DiamondReportsAndRoughStockDashboardsReadTheirTables()
-        Q("INSERT INTO Assort_InOut (Assort_Date, In_Out, Carat) VALUES ('2091-03-01','IN',5), ('2091-03-01','OUT',2), ('2091-03-02','IN',1.5)")
+        CommonTests.Query("INSERT INTO Assort_InOut (Assort_Date, In_Out, Carat) VALUES ('2091-03-01','IN',5), ('2091-03-01','OUT',2), ('2091-03-02','IN',1.5)")
         Dim a = ReportClass.Get_DailyAssortInOutCts(#3/1/2091#, #3/1/2091#)
         Assert.Equal({5D, 2D, 1D}, Nums(a, "In_Cts", "Out_Cts").Append(a.Rows.Count))
-        Dim rp = Id("INSERT INTO Rough_Purchase (Branch_Id, Purchase_Date, Lot_No, Pcs, Carat) VALUES (10001, '2021-03-01', @p0, 10, 20)", Tag)
-        Dim iss = Id("INSERT INTO Rough_Mfg_Issue (Rough_Purchase_Id, Issue_Date, Pcs, Carat) VALUES (@p0, '2021-04-01', 4, 8.5)", rp)
+        Dim rp = CommonTests.NewId("INSERT INTO Rough_Purchase (Branch_Id, Purchase_Date, Lot_No, Pcs, Carat) VALUES (10001, '2021-03-01', @p0, 10, 20)", Tag)
+        Dim iss = CommonTests.NewId("INSERT INTO Rough_Mfg_Issue (Rough_Purchase_Id, Issue_Date, Pcs, Carat) VALUES (@p0, '2021-04-01', 4, 8.5)", rp)
         Assert.Equal({6D, 11.5D}, Nums(ReportClass.Get_RoughStockDashboardData("10001"), "Stock_Pcs", "Stock_Carat"))
         Assert.Equal({20D, 8.5D}, Nums(ReportClass.Get_RoughStockDashboardGraphData(B, "Year"), "Purchased_Carat", "Issued_Carat"))
         Assert.Equal(Tag, R(ReportClass.Get_RoughPurchase_Report(rp))("Lot_No"))
         Assert.Equal({iss}, Nums(R(ReportClass.Get_RoughPurchase_WithSubReport(rp), 0, 1), "IssueDetail_Id"))
         Assert.Equal(Tag, R(ReportClass.Get_RoughPurchase_MfgIssueReport(iss))("Lot_No"))
-        Q("INSERT INTO Branch_Stock (Branch_Id, Entry_Date, In_Out, Is_MixStock, Shape_Id, Clarity_Id, Size_Id, Carat) VALUES (10001,'2021-03-01','IN',0,1,1,1,10)," &
+        CommonTests.Query("INSERT INTO Branch_Stock (Branch_Id, Entry_Date, In_Out, Is_MixStock, Shape_Id, Clarity_Id, Size_Id, Carat) VALUES (10001,'2021-03-01','IN',0,1,1,1,10)," &
           "(10001,'2021-03-02','OUT',0,1,1,1,3), (10001,'2021-03-02','IN',0,2,1,1,4), (10001,'2021-03-02','IN',1,1,1,1,50), (10002,'2021-03-02','IN',0,1,1,1,70)")
         Dim s = ReportClass.Get_BranchWise_Stock_InOut_GetSummary(B, #3/2/2021#, #3/31/2021#, False, "", "", "")
         Assert.Equal({1D, 10D, 4D, 3D, 11D}, {CDec(s.Rows.Count)}.Concat(Nums(s, "Opening_Carat", "In_Carat", "Out_Carat", "Closing_Carat")))
         Assert.Equal({3D}, Nums(ReportClass.Get_BranchWise_Stock_InOut_GetDetail(B, "OUT", #3/1/2021#, #3/31/2021#, #3/2/2021#, False, "", "", ""), "Carat"))
         Assert.Equal({7D}, Nums(ReportClass.Get_BranchWise_DiamondSummary(B, #3/2/2021#, #3/31/2021#, False, "1", "", ""), "Closing_Carat"))
         Assert.Equal(2, ReportClass.Get_BranchWise_DiamondDetail(B, #3/2/2021#, False, "", "", "").Rows.Count)
-        Q("INSERT INTO Polish_Assortment (Lot_Id, Branch_Id, Assort_Date, Pcs, Carat, Rate) VALUES (@p0,10001,'2021-03-01',3,1.5,200), (@p0,10001,'2021-03-09',2,0.5,100)", rp)
+        CommonTests.Query("INSERT INTO Polish_Assortment (Lot_Id, Branch_Id, Assort_Date, Pcs, Carat, Rate) VALUES (@p0,10001,'2021-03-01',3,1.5,200), (@p0,10001,'2021-03-09',2,0.5,100)", rp)
         Assert.Equal({2D, 350D}, Nums(ReportClass.Get_PolishAssortmentLotDetail("2021-03-01", "2021-03-31", "10001"), "Carat", "Amount"))
         Assert.Equal({24D}, Nums(ReportClass.Get_PolishAssortmentData(rp.ToString(), 80, 1000), "Amount"))
     End Sub

@@ -7,16 +7,16 @@ Public Class TransReportTests
     ' sale into the bank and 200 rent paid in cash.
     Public Sub New()
         CommonDAL.gCompId = Comp : CommonDAL.gYearId = Comp : CommonDAL.gLogId = 1
-        Exec("DELETE d FROM D_Trans d JOIN M_Trans t ON t.VNO = d.TRANVNO WHERE t.COMPCODE IN (9001, 9002);
+        CommonTests.Execute("DELETE d FROM D_Trans d JOIN M_Trans t ON t.VNO = d.TRANVNO WHERE t.COMPCODE IN (9001, 9002);
               DELETE d FROM D_Ledger d JOIN M_Ledger l ON l.V_id = d.V_id WHERE l.COMPCODE IN (9001, 9002);
               DELETE FROM M_Trans WHERE COMPCODE IN (9001, 9002); DELETE FROM M_Ledger WHERE COMPCODE IN (9001, 9002);
               DELETE FROM Acc_Ledger_Master WHERE Comp_Id = 9001; DELETE FROM M_LedgerGroupMaster WHERE Company_Id = 9001;
               DELETE FROM Book_Setting WHERE COMPCODE IN (9001, 9002); DELETE FROM M_Item WHERE Company_Id = 9001")
         Party = Ledger("Party", "Sundry Debtors", "24AAAAA0000A1Z5") : Supplier = Ledger("Supplier", "Sundry Creditors", "24BBBBB0000B1Z5")
         Cash = Ledger("Cash", "Cash-in-Hand") : Bank = Ledger("Bank", "Bank Accounts") : Rent = Ledger("Rent", "Indirect Expenses")
-        SaleBook = NewId("INSERT INTO Book_Setting (Book_Name, Book_Type, COMPCODE) VALUES ('Sales', 'SALE', @p0)", Comp)
-        PurBook = NewId("INSERT INTO Book_Setting (Book_Name, Book_Type, COMPCODE) VALUES ('Purchases', 'PURCHASE', @p0)", Comp)
-        Item = NewId("INSERT INTO M_Item (Item_Name, HSN_No, Opn_Bal, Opn_Rate, Company_Id) VALUES ('Cloth', '5208', 10, 5, @p0)", Comp)
+        SaleBook = CommonTests.NewId("INSERT INTO Book_Setting (Book_Name, Book_Type, COMPCODE) VALUES ('Sales', 'SALE', @p0)", Comp)
+        PurBook = CommonTests.NewId("INSERT INTO Book_Setting (Book_Name, Book_Type, COMPCODE) VALUES ('Purchases', 'PURCHASE', @p0)", Comp)
+        Item = CommonTests.NewId("INSERT INTO M_Item (Item_Name, HSN_No, Opn_Bal, Opn_Rate, Company_Id) VALUES ('Cloth', '5208', 10, 5, @p0)", Comp)
         Trans(PurBook, Supplier, #4/10/2024#, 100, 10)
         SaleVno = Trans(SaleBook, Party, #5/5/2024#, 60, 20)
         Trans(SaleBook, Party, #7/1/2024#, 5, 20)
@@ -24,15 +24,9 @@ Public Class TransReportTests
         Voucher("P", Cash, Rent, 200, #5/25/2024#)
     End Sub
 
-    Private Shared Sub Exec(sql As String, ParamArray v() As Object)
-        SqlHelper.ExecuteNonQuery(SqlHelper.GetConnection, CommandType.Text, sql, v.Select(Function(x, i) New SqlParameter("@p" & i, x)).ToArray())
-    End Sub
-    Private Shared Function NewId(sql As String, ParamArray v() As Object) As Integer
-        Return CInt(CommonTests.Query(sql & "; SELECT LAST_INSERT_ID()", v.Select(Function(x, i) New SqlParameter("@p" & i, x)).ToArray()).Rows(0)(0))
-    End Function
     Private Shared Function Ledger(name As String, group As String, Optional gstin As String = "") As Integer
-        Dim g As Integer = NewId("INSERT INTO M_LedgerGroupMaster (LedgerGroup_Name, Company_Id, Active) VALUES (@p0, @p1, 1)", group, Comp)
-        Return NewId("INSERT INTO Acc_Ledger_Master (Account_Name, Group_Id, Comp_Id, GST_TIN_NO) VALUES (@p0, @p1, @p2, @p3)", name, g, Comp, gstin)
+        Dim g As Integer = CommonTests.NewId("INSERT INTO M_LedgerGroupMaster (LedgerGroup_Name, Company_Id, Active) VALUES (@p0, @p1, 1)", group, Comp)
+        Return CommonTests.NewId("INSERT INTO Acc_Ledger_Master (Account_Name, Group_Id, Comp_Id, GST_TIN_NO) VALUES (@p0, @p1, @p2, @p3)", name, g, Comp, gstin)
     End Function
 
     ' A bill of one line with 5% GST split into CGST and SGST.
@@ -134,7 +128,7 @@ Public Class TransReportTests
     <Fact>
     Public Sub AnotherCompanysEntriesAreLeftOut()
         CommonDAL.gCompId = Other
-        Dim book As Integer = NewId("INSERT INTO Book_Setting (Book_Name, Book_Type, COMPCODE) VALUES ('Other', 'SALE', @p0)", Other)
+        Dim book As Integer = CommonTests.NewId("INSERT INTO Book_Setting (Book_Name, Book_Type, COMPCODE) VALUES ('Other', 'SALE', @p0)", Other)
         Trans(book, Party, #5/6/2024#, 7, 20)
         CommonDAL.gCompId = Comp
         Assert.Equal(1260D, CDec(M_Trans.GET_PL_REPORT(Comp, "", "", 0, "2024-06-30", 0, "2024-04-01").Tables(1).Rows(0)("Income")))

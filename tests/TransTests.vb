@@ -7,13 +7,8 @@ Public Class TransTests
         Book = NewBook("SALE", 0)
     End Sub
 
-    Private Shared Function Query(sql As String, ParamArray v() As Object) As DataTable
-        Return SqlHelper.ExecuteDataset(SqlHelper.GetConnection, CommandType.Text, sql, v.Select(Function(x, i) New SqlParameter("@p" & i, x)).ToArray()).Tables.Cast(Of DataTable).FirstOrDefault()
-    End Function
-
     Private Function NewBook(type As String, against As Integer) As Integer
-        Query("INSERT INTO Book_Setting (Book_Name, Book_Type, AGBOOKVNO, COMPCODE) VALUES (@p0, @p1, @p2, 7001)", Tag & type, type, against)
-        Return CInt(Query("SELECT MAX(BOOKVNO) FROM Book_Setting WHERE Book_Name=@p0", Tag & type).Rows(0)(0))
+        Return CommonTests.NewId("INSERT INTO Book_Setting (Book_Name, Book_Type, AGBOOKVNO, COMPCODE) VALUES (@p0, @p1, @p2, 7001)", Tag & type, type, against)
     End Function
 
     ' A DataTable of the named columns, filled row by row from v.
@@ -52,7 +47,7 @@ Public Class TransTests
     End Function
 
     Private Shared Function LineId(vno As Integer, srNo As Integer) As Integer
-        Return CInt(Query("SELECT D_VNO FROM D_Trans WHERE TRANVNO=@p0 AND SRNO=@p1", vno, srNo).Rows(0)(0))
+        Return CInt(CommonTests.Query("SELECT D_VNO FROM D_Trans WHERE TRANVNO=@p0 AND SRNO=@p1", vno, srNo).Rows(0)(0))
     End Function
 
     Private Shared Function Sizes(ds As DataSet) As Integer()
@@ -60,7 +55,7 @@ Public Class TransTests
     End Function
 
     Private Shared Function Count(table As String, vno As Integer) As Integer
-        Return CInt(Query("SELECT COUNT(*) FROM " & table & " WHERE TRANVNO=@p0", vno).Rows(0)(0))
+        Return CInt(CommonTests.Query("SELECT COUNT(*) FROM " & table & " WHERE TRANVNO=@p0", vno).Rows(0)(0))
     End Function
 
     <Fact>
@@ -85,12 +80,12 @@ Public Class TransTests
         Assert.Equal(0, M_Trans.VNO_INUSE(vno))
         Insert(NewBook("SALE RETURN", Book), "R", Dtl(1, 11, 2, LineId(vno, 1)))
         Assert.Equal(1, M_Trans.VNO_INUSE(vno))
-        Query("INSERT INTO Acc_Ledger_Master (Account_Name, AccLockDate, Comp_Id) VALUES (@p0, '2024-03-31', 7001)", "P" & Tag)
-        Dim party As Integer = CInt(Query("SELECT Account_id FROM Acc_Ledger_Master WHERE Account_Name=@p0", "P" & Tag).Rows(0)(0))
+        CommonTests.Query("INSERT INTO Acc_Ledger_Master (Account_Name, AccLockDate, Comp_Id) VALUES (@p0, '2024-03-31', 7001)", "P" & Tag)
+        Dim party As Integer = CInt(CommonTests.Query("SELECT Account_id FROM Acc_Ledger_Master WHERE Account_Name=@p0", "P" & Tag).Rows(0)(0))
         Assert.True(M_Trans.GetPartyIsBlocked(#3/31/2024#, party))
         Assert.False(M_Trans.GetPartyIsBlocked(#4/1/2024#, party))
         Assert.Equal(1, CInt(New M_Trans().UpdateModifyRegister(Dt(Tbl("VNO ModType USERID MDATE REMARK", vno, "EDIT", 1, "2024-05-02", Tag)))))
-        Assert.Equal("EDIT", Query("SELECT ModType FROM Modify_Register WHERE VNO=@p0 AND COMPCODE=7001", vno).Rows(0)(0))
+        Assert.Equal("EDIT", CommonTests.Query("SELECT ModType FROM Modify_Register WHERE VNO=@p0 AND COMPCODE=7001", vno).Rows(0)(0))
     End Sub
 
     <Fact>
@@ -100,12 +95,12 @@ Public Class TransTests
         Dim m As M_Trans_Model = Model(Book, "U2", Dtl(1, 11, 7, 0), Qn(1, 1, 7))
         m._VNO = vno
         Assert.Equal(vno, CInt(New M_Trans().UpdateM_Trans(m)))
-        Dim lines As DataTable = Query("SELECT D_VNO, QTY FROM D_Trans WHERE TRANVNO=@p0", vno)
+        Dim lines As DataTable = CommonTests.Query("SELECT D_VNO, QTY FROM D_Trans WHERE TRANVNO=@p0", vno)
         Assert.Equal(1, lines.Rows.Count)
         Assert.Equal(first, CInt(lines.Rows(0)("D_VNO")))
         Assert.Equal(7D, CDec(lines.Rows(0)("QTY")))
         Assert.Equal(1, Count("D_Trans_Qnty", vno))
-        Assert.Equal("U2" & Tag, Query("SELECT BILLNO FROM M_Trans WHERE VNO=@p0", vno).Rows(0)(0))
+        Assert.Equal("U2" & Tag, CommonTests.Query("SELECT BILLNO FROM M_Trans WHERE VNO=@p0", vno).Rows(0)(0))
         m._VNO = -1
         Assert.Equal(0, CInt(New M_Trans().UpdateM_Trans(m)))
     End Sub
@@ -114,7 +109,7 @@ Public Class TransTests
     Public Sub DeleteRemovesTheHeaderLinesAndQuantities()
         Dim vno As Integer = Insert(Book, "D", Dtl(1, 11, 5, 0), Qn(1, 1, 5))
         Assert.Equal(1, M_Trans.Delete(vno))
-        Assert.Equal(0, Count("D_Trans", vno) + Count("D_Trans_Qnty", vno) + Query("SELECT VNO FROM M_Trans WHERE VNO=@p0", vno).Rows.Count)
+        Assert.Equal(0, Count("D_Trans", vno) + Count("D_Trans_Qnty", vno) + CommonTests.Query("SELECT VNO FROM M_Trans WHERE VNO=@p0", vno).Rows.Count)
         Assert.Equal(0, M_Trans.Delete(vno))
     End Sub
 
@@ -204,9 +199,9 @@ Public Class TransTests
 
     <Fact>
     Public Sub BarcodeGivesTheItemAndItsGstRateOnTheDate()
-        Query("INSERT INTO M_Item (Item_Name, Gst) VALUES (@p0, 18)", "I" & Tag)
-        Dim item As Integer = CInt(Query("SELECT Item_Id FROM M_Item WHERE Item_Name=@p0", "I" & Tag).Rows(0)(0))
-        Query("INSERT INTO M_Item_GST (Item_Id, From_Date, Gst) VALUES (@p0, '2024-01-01', 5), (@p0, '2024-06-01', 12)", item)
+        CommonTests.Query("INSERT INTO M_Item (Item_Name, Gst) VALUES (@p0, 18)", "I" & Tag)
+        Dim item As Integer = CInt(CommonTests.Query("SELECT Item_Id FROM M_Item WHERE Item_Name=@p0", "I" & Tag).Rows(0)(0))
+        CommonTests.Query("INSERT INTO M_Item_GST (Item_Id, From_Date, Gst) VALUES (@p0, '2024-01-01', 5), (@p0, '2024-06-01', 12)", item)
         Dim m As M_Trans_Model = Dt(Tbl("BARCODE QUALVNO COLOVNO DESIGNVNO SIZEVNO QTY RATE", Tag, item, 0, 0, 0, 1, 99, Tag & "2", item, 0, 0, 0, 1, 99))
         Assert.Equal(2, New M_Trans().Insert_BARCODEDETAIL(m))
         Assert.Equal(2, New M_Trans().Insert_BARCODEDETAIL(m))
@@ -237,7 +232,7 @@ Public Class TransTests
         Dim ds As DataSet = M_Trans.GetTransactionPrint(" AND M_Trans.VNO=" & vno)
         Assert.Equal({1, 2, 1}, Sizes(ds))
         Assert.Equal(Tag & "SALE", ds.Tables(0).Rows(0)("Book_Name"))
-        Query("INSERT INTO Acc_Ledger_Master (Account_Name, Address1, Comp_Id) VALUES (@p0, 'Ring Road', 7001)", "E" & Tag)
+        CommonTests.Query("INSERT INTO Acc_Ledger_Master (Account_Name, Address1, Comp_Id) VALUES (@p0, 'Ring Road', 7001)", "E" & Tag)
         ds = M_Trans.GetEvelopPrint(" AND 1=0", " AND Acc_Ledger_Master.Account_Name='E" & Tag & "'")
         Assert.Equal(0, ds.Tables(0).Rows.Count)
         Assert.Equal("Ring Road", ds.Tables(1).Rows(0)("Address1"))
