@@ -92,17 +92,17 @@ CREATE PROCEDURE M_Item_GetData(p_SearchParam TEXT, p_CompId INT)
 CREATE FUNCTION M_Item_GST_On(p_Item_Id INT, p_Date DATETIME) RETURNS INT READS SQL DATA
   RETURN (SELECT Id FROM M_Item_GST WHERE Item_Id = p_Item_Id AND From_Date <= p_Date ORDER BY From_Date DESC LIMIT 1)$$
 -- The GST in force, else the item's own Gst.
-CREATE PROCEDURE M_Item_GSTRATE_GetData(p_Item_Id INT, p_Date VARCHAR(30))
+CREATE PROCEDURE M_Item_GSTRATE_GetData(p_Item_Id INT, p_Date DATETIME)
   SELECT i.Item_Id, g.From_Date, IFNULL(g.Gst, i.Gst) Gst, IFNULL(g.CESS, i.CESS) CESS FROM M_Item i
-  LEFT JOIN M_Item_GST g ON g.Id = M_Item_GST_On(i.Item_Id, CAST(p_Date AS DATETIME)) WHERE i.Item_Id = p_Item_Id$$
-CREATE PROCEDURE Get_RateFormula(p_QualityId INT, p_GstDate VARCHAR(30))
+  LEFT JOIN M_Item_GST g ON g.Id = M_Item_GST_On(i.Item_Id, p_Date) WHERE i.Item_Id = p_Item_Id$$
+CREATE PROCEDURE Get_RateFormula(p_QualityId INT, p_GstDate DATETIME)
   SELECT i.Item_Id, i.Rate_Formula, i.Rate_Per, i.Cut, IFNULL(g.Gst, i.Gst) Gst, IFNULL(g.CESS, i.CESS) CESS FROM M_Item i
-  LEFT JOIN M_Item_GST g ON g.Id = M_Item_GST_On(i.Item_Id, CAST(p_GstDate AS DATETIME)) WHERE i.Item_Id = p_QualityId$$
+  LEFT JOIN M_Item_GST g ON g.Id = M_Item_GST_On(i.Item_Id, p_GstDate) WHERE i.Item_Id = p_QualityId$$
 -- The company's items with the GST on p_GstDate and the stock: opening plus QTY of lines of PURCHASE... books, less SALE...
 -- books' (Rpt_Out), at the location, colour and size (0: any), leaving out line p_D_VNO (the one being edited). QualityId,
 -- BOOKVNO unused.
 CREATE PROCEDURE POPup_Quality(p_SearchParam TEXT, p_CompId INT, p_QualityId INT, p_LocationId INT, p_ColorId INT,
-  p_SizeId INT, p_D_VNO INT, p_BOOKVNO INT, p_GstDate VARCHAR(30))
+  p_SizeId INT, p_D_VNO INT, p_BOOKVNO INT, p_GstDate DATETIME)
   EXECUTE IMMEDIATE CONCAT('SELECT i.Item_Id, i.Item_Name, i.Item_Code, i.HSN_No, u.Unit_Name, i.Purchase_Rate, i.Sale_Rate,
     IFNULL(g.Gst, i.Gst) Gst, IFNULL(g.CESS, i.CESS) CESS, IFNULL(i.Opn_Bal, 0) + (SELECT IFNULL(SUM(IF(Rpt_Out(b.Book_Type),
     -d.QTY, d.QTY)), 0) FROM D_Trans d JOIN M_Trans m ON m.VNO = d.TRANVNO JOIN Book_Setting b ON b.BOOKVNO = m.BOOKVNO
@@ -111,7 +111,7 @@ CREATE PROCEDURE POPup_Quality(p_SearchParam TEXT, p_CompId INT, p_QualityId INT
     FROM M_Item i LEFT JOIN M_Unit u ON u.Unit_Id = i.Unit_Id LEFT JOIN M_Item_GST g ON g.Id = M_Item_GST_On(i.Item_Id, ?)
     WHERE i.Company_Id = ? ', IFNULL(p_SearchParam, ''))
   USING p_CompId, IFNULL(p_LocationId, 0), IFNULL(p_ColorId, 0), IFNULL(p_SizeId, 0), IFNULL(p_D_VNO, 0),
-    CAST(p_GstDate AS DATETIME), p_CompId$$
+    p_GstDate, p_CompId$$
 CREATE PROCEDURE POPup_QualityGROUP(p_SearchParam TEXT)
   EXECUTE IMMEDIATE CONCAT('SELECT Item_Group_Id, Item_Group_Name FROM M_Item_Group WHERE 1=1 ', IFNULL(p_SearchParam, ''))$$
 DELIMITER ;

@@ -30,7 +30,7 @@ CREATE PROCEDURE M_LocationMaster_GetData(p_SearchParam TEXT)
   EXECUTE IMMEDIATE CONCAT('SELECT * FROM M_LocationMaster WHERE 1=1 ', IFNULL(p_SearchParam, ''))$$
 -- The company's locations that SearchParam picks; these tables hold no stock, so the other filters go unused.
 CREATE PROCEDURE POPup_Location(p_SearchParam TEXT, p_CompId INT, p_QualityId INT, p_LocationId INT, p_ColorId INT, p_SizeId INT,
-  p_D_VNO INT, p_BOOKVNO INT, p_GstDate VARCHAR(30))
+  p_D_VNO INT, p_BOOKVNO INT, p_GstDate DATETIME)
   EXECUTE IMMEDIATE CONCAT('SELECT Location_Id, Location_Name FROM M_LocationMaster WHERE Company_Id = ? ', IFNULL(p_SearchParam, ''))
     USING p_CompId$$
 DELIMITER ;

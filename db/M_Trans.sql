@@ -377,14 +377,14 @@ END$$
 
 -- Barcodes WHERE <SearchParam>, the first topRecord of them ('' all), with the item's GST rate in force on GstDate
 -- (the item's own rate where none is dated) and whether party ACCODE is in the state.
-CREATE PROCEDURE Get_BarcodeDetail(p_SearchParam TEXT, p_topRecord VARCHAR(20), p_ACCODE VARCHAR(20), p_GstDate VARCHAR(30))
+CREATE PROCEDURE Get_BarcodeDetail(p_SearchParam TEXT, p_topRecord VARCHAR(20), p_ACCODE VARCHAR(20), p_GstDate DATETIME)
 BEGIN
   SET @M_Trans_q = CONCAT('SELECT Barcode_Detail.*, M_Item.Item_Name, M_Item.HSN_No, IFNULL((SELECT g.Gst FROM M_Item_GST g
     WHERE g.Item_Id = Barcode_Detail.QUALVNO AND g.From_Date <= ? ORDER BY g.From_Date DESC LIMIT 1), M_Item.Gst) AS GSTP,
     (SELECT InState FROM Acc_Ledger_Master WHERE Account_id = ?) AS InState
     FROM Barcode_Detail LEFT JOIN M_Item ON M_Item.Item_Id = Barcode_Detail.QUALVNO WHERE 1=1 ',
     IFNULL(p_SearchParam, ''), ' ORDER BY Barcode_Detail.Id LIMIT ?');
-  SET @M_Trans_d = CAST(p_GstDate AS DATETIME), @M_Trans_a = p_ACCODE,
+  SET @M_Trans_d = p_GstDate, @M_Trans_a = p_ACCODE,
     @M_Trans_n = IF(IFNULL(p_topRecord, '') = '', 2147483647, CAST(p_topRecord AS UNSIGNED));
   PREPARE s FROM @M_Trans_q; EXECUTE s USING @M_Trans_d, @M_Trans_a, @M_Trans_n; DEALLOCATE PREPARE s;
 END$$

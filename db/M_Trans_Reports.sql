@@ -1,5 +1,5 @@
--- Account, stock and GST reports of M_Trans. Dates come as 'yyyy-MM-dd' text into DATE parameters; lists (partyField,
--- QualityField, ...) are comma-separated ids, an empty one taking all.
+-- Account, stock and GST reports of M_Trans. Dates come as text into DATE parameters, read as SQL Server reads them;
+-- lists (partyField, QualityField, ...) are comma-separated ids, an empty one taking all.
 DELIMITER $$
 CREATE FUNCTION Rpt_In(p_Id INT, p_List TEXT) RETURNS INT DETERMINISTIC
   RETURN IFNULL(p_List, '') = '' OR FIND_IN_SET(p_Id, REPLACE(p_List, ' ', '')) > 0$$

@@ -28,6 +28,6 @@ CREATE PROCEDURE M_Unit_GetMaxOrder()
   SELECT IFNULL(MAX(Unit_Id), 0) + 1 AS MaxNo FROM M_Unit$$
 -- Units are of no company and hold no stock: the popup lists those SearchParam picks; the other filters go unused.
 CREATE PROCEDURE POPup_UNIT(p_SearchParam TEXT, p_CompId INT, p_QualityId INT, p_LocationId INT, p_ColorId INT, p_SizeId INT,
-  p_D_VNO INT, p_BOOKVNO INT, p_GstDate VARCHAR(30))
+  p_D_VNO INT, p_BOOKVNO INT, p_GstDate DATETIME)
   EXECUTE IMMEDIATE CONCAT('SELECT Unit_Id, Unit_Name FROM M_Unit WHERE 1=1 ', IFNULL(p_SearchParam, ''))$$
 DELIMITER ;

@@ -117,7 +117,7 @@ BEGIN
     AND DATE(DUEDATE) < CURDATE() ORDER BY Party_Name, DUEDATE;
 END$$
 -- Dates arrive as text. What vouchers dated in the range settled of the bills of the brokers (BROKACCODE1).
-CREATE PROCEDURE BROKER_PAYMENT_REPORT(p_FROM_DATE VARCHAR(30), p_TO_DATE VARCHAR(30), p_BROKER_ID TEXT, p_BRANCH_ID TEXT)
+CREATE PROCEDURE BROKER_PAYMENT_REPORT(p_FROM_DATE DATETIME, p_TO_DATE DATETIME, p_BROKER_ID TEXT, p_BRANCH_ID TEXT)
   SELECT t.BROKACCODE1 Broker_Id, b.Account_Name Broker_Name, t.ACCODE Party_Id, a.Account_Name Party_Name, t.VNO, t.BILLNO,
     t.EDATE Bill_Date, t.NETAMT, m.V_id, m.EDATE Paid_Date, d.AMOUNT Paid
   FROM D_Ledger d JOIN M_Ledger m ON m.V_id = d.V_id JOIN M_Trans t ON t.VNO = d.BILLVNO
@@ -240,7 +240,7 @@ CREATE PROCEDURE Get_BranchWise_DiamondDetail(p_Branch_Id INT, p_From_Date DATET
     AND Rpt_In(Size_Id, p_Size_Id) ORDER BY Stock_Id$$
 
 -- Dates arrive as text. Each lot of the branches assorted in the range, with its totals.
-CREATE PROCEDURE Polish_Assortment_GetLotDetail(p_FROM_DATE VARCHAR(30), p_TO_DATE VARCHAR(30), p_BRANCH_ID TEXT)
+CREATE PROCEDURE Polish_Assortment_GetLotDetail(p_FROM_DATE DATETIME, p_TO_DATE DATETIME, p_BRANCH_ID TEXT)
   SELECT Lot_Id, Branch_Id, MIN(Assort_Date) Assort_Date, SUM(Pcs) Pcs, SUM(Carat) Carat, SUM(Carat * Rate) Amount
   FROM Polish_Assortment WHERE Rpt_In(Branch_Id, p_BRANCH_ID)
     AND DATE(Assort_Date) BETWEEN CAST(p_FROM_DATE AS DATE) AND CAST(p_TO_DATE AS DATE)

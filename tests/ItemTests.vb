@@ -48,10 +48,10 @@ Public Class ItemTests
     <Fact>
     Public Sub GstRateIsTheOneInForceOnTheDate()
         Dim id As Integer = CInt(New M_Item().Insert(NewItem("G" & Tag, Rates(#1/1/2022#, 12D, #7/1/2017#, 5D))))
-        Assert.Equal(18D, CDec(M_Item.GetGSTTable(id, "2017-06-30").Rows(0)("Gst")))
-        Assert.Equal(5D, CDec(M_Item.GetGSTTable(id, "2021-12-31").Rows(0)("Gst")))
-        Assert.Equal(12D, CDec(M_Item.GetGSTTable(id, "2022-01-01").Rows(0)("Gst")))
-        Dim f As DataRow = M_Item.GetRateFormula(id, "2021-06-01").Rows(0)
+        Assert.Equal(18D, CDec(M_Item.GetGSTTable(id, "06/30/2017").Rows(0)("Gst")))
+        Assert.Equal(5D, CDec(M_Item.GetGSTTable(id, "Dec 31 2021").Rows(0)("Gst")))
+        Assert.Equal(12D, CDec(M_Item.GetGSTTable(id, "20220101").Rows(0)("Gst")))
+        Dim f As DataRow = M_Item.GetRateFormula(id, "12/12/2020").Rows(0)
         Assert.Equal("QTY*RATE", f("Rate_Formula"))
         Assert.Equal(5D, CDec(f("Gst")))
     End Sub

@@ -119,7 +119,8 @@ Public Class ReportTests
         Assert.Equal({7D}, Nums(ReportClass.Get_BranchWise_DiamondSummary(B, #3/2/2021#, #3/31/2021#, False, "1", "", ""), "Closing_Carat"))
         Assert.Equal(2, ReportClass.Get_BranchWise_DiamondDetail(B, #3/2/2021#, False, "", "", "").Rows.Count)
         CommonTests.Query("INSERT INTO Polish_Assortment (Lot_Id, Branch_Id, Assort_Date, Pcs, Carat, Rate) VALUES (@p0,10001,'2021-03-01',3,1.5,200), (@p0,10001,'2021-03-09',2,0.5,100)", rp)
-        Assert.Equal({2D, 350D}, Nums(ReportClass.Get_PolishAssortmentLotDetail("2021-03-01", "2021-03-31", "10001"), "Carat", "Amount"))
+        Assert.Equal({2D, 350D}, Nums(ReportClass.Get_PolishAssortmentLotDetail("03/01/2021", "03/31/2021", "10001"), "Carat", "Amount"))
+        Assert.Equal(241, Assert.Throws(Of SqlException)(Function() ReportClass.Get_PolishAssortmentLotDetail("03/01/2021", "31-31-2021", "10001")).Number)
         Assert.Equal({24D}, Nums(ReportClass.Get_PolishAssortmentData(rp.ToString(), 80, 1000), "Amount"))
     End Sub
 

@@ -206,7 +206,7 @@ Public Class TransTests
         Assert.Equal(2, New M_Trans().Insert_BARCODEDETAIL(m))
         Assert.Equal(2, New M_Trans().Insert_BARCODEDETAIL(m))
         Dim cond As String = " AND Barcode_Detail.BARCODE LIKE '" & Tag & "%'"
-        Assert.Equal(2, M_Trans.Get_BarcodeDetail(cond).Rows.Count)
+        Assert.Equal({12D, 12D}, M_Trans.Get_BarcodeDetail(cond).Rows.Cast(Of DataRow).Select(Function(x) CDec(x("GSTP"))))
         Dim r As DataRow = M_Trans.Get_BarcodeDetail(cond, "1", "0", "2024-05-01").Rows.Cast(Of DataRow).Single()
         Assert.Equal("I" & Tag, r("Item_Name"))
         Assert.Equal(5D, CDec(r("GSTP")))

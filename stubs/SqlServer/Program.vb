@@ -29,6 +29,29 @@ Module Program
                 Return If(x.Value.StartsWith("ISNULL", StringComparison.OrdinalIgnoreCase), "IFNULL(", "")
             End Function, RegexOptions.IgnoreCase)
     End Function
+
+    ''' <summary>A text read as a date the way SQL Server reads it under us_english (DATEFORMAT mdy): month/day/year
+    ''' with / - or . between, year first (yyyy-MM-dd), yyyyMMdd, or a month's name ("May 6 2024"), each with an
+    ''' optional time; a blank text is 1900-01-01. Nothing where the text is no date.</summary>
+    Function SqlDate(text As String) As Object
+        If text.Trim() = "" Then Return New DateTime(1900, 1, 1)
+        Dim days = {"M/d/yyyy", "M-d-yyyy", "M.d.yyyy", "M/d/yy", "M-d-yy", "M.d.yy", "yyyy-M-d", "yyyy/M/d", "yyyy.M.d", "yyyyMMdd",
+                    "MMM d yyyy", "MMMM d yyyy", "MMM d, yyyy", "MMMM d, yyyy", "d MMM yyyy", "d MMMM yyyy", "yyyy-MM-ddTHH:mm:ss.FFFFFFF"}
+        Dim times = {"", " H:mm", " H:mm:ss.FFFFFFF", " h:mmtt", " h:mm:ss.FFFFFFFtt", " h:mm tt", " h:mm:ss.FFFFFFF tt"}
+        Dim result As DateTime
+        If DateTime.TryParseExact(text.Trim(), days.SelectMany(Function(d) times.Select(Function(t) d & t)).ToArray(), UsEnglish,
+                                  DateTimeStyles.AllowWhiteSpaces, result) Then Return result
+        Return Nothing
+    End Function
+
+    ''' <summary>Invariant names of months, two-digit years up to 2049 as on SQL Server.</summary>
+    ReadOnly UsEnglish As CultureInfo = MakeUsEnglish()
+
+    Function MakeUsEnglish() As CultureInfo
+        Dim c = CType(CultureInfo.InvariantCulture.Clone(), CultureInfo)
+        c.DateTimeFormat.Calendar.TwoDigitYearMax = 2049
+        Return c
+    End Function
 End Module
 
 ''' <summary>A parameter of an RPC: Var is the MariaDB user variable it is bound to.</summary>
@@ -149,10 +172,13 @@ Class Session
         End If
         ' Procedure X with a parameter @Name: MariaDB procedure X with p_Name; one not sent gets NULL.
         name = Regex.Replace(name, "^.*\.|[\[\]]", "")
-        Dim formal As New List(Of String)
-        Using rd = Command("SELECT PARAMETER_NAME FROM information_schema.PARAMETERS WHERE SPECIFIC_SCHEMA=DATABASE() " &
+        Dim formal As New List(Of String), dates As New List(Of String)
+        Using rd = Command("SELECT PARAMETER_NAME, DATA_TYPE FROM information_schema.PARAMETERS WHERE SPECIFIC_SCHEMA=DATABASE() " &
                            "AND SPECIFIC_NAME=@_0 AND ROUTINE_TYPE='PROCEDURE' ORDER BY ORDINAL_POSITION", name).ExecuteReader()
-            Do While rd.Read() : formal.Add(rd.GetString(0)) : Loop
+            Do While rd.Read()
+                formal.Add(rd.GetString(0))
+                If rd.GetString(1) Like "date*" OrElse rd.GetString(1) = "timestamp" Then dates.Add(rd.GetString(0))
+            Loop
         End Using
         Dim key As Func(Of Param, String) = Function(p) "p_" & p.Var.Substring(1)
         Dim lacking = ps.Find(Function(p) formal.Count > 0 AndAlso Not formal.Contains(key(p), StringComparer.OrdinalIgnoreCase))
@@ -160,6 +186,14 @@ Class Session
             w.Error(8145, "Procedure " & name & " has no parameter named " & lacking.Var & ".") : w.Done(&HFE, 2, 0)
             Return
         End If
+        ' A text sent to a date parameter is read as SQL Server reads it, not as MariaDB would.
+        For Each p In ps.FindAll(Function(x) TypeOf x.Value Is String AndAlso dates.Contains(key(x), StringComparer.OrdinalIgnoreCase))
+            p.Value = SqlDate(p.Value)
+            If p.Value Is Nothing Then
+                w.Error(241, "Conversion failed when converting date and/or time from character string.") : w.Done(&HFE, 2, 0)
+                Return
+            End If
+        Next
         Dim args = formal.Select(Function(f) If(ps.Find(Function(p) key(p).Equals(f, StringComparison.OrdinalIgnoreCase))?.Var, "NULL"))
         Execute("CALL `" & name & "`(" & String.Join(",", args) & ")", ps, True)
     End Sub
