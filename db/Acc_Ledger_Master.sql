@@ -141,10 +141,12 @@ CREATE PROCEDURE GetAccBalance(p_Account_id INT, p_CompId INT, p_YearId INT)
     + (SELECT IFNULL(SUM(IF(PayRecType LIKE 'R%', -1, 1) * ((ACCODE = p_Account_id) - (CashBankCode = p_Account_id)) * AMOUNT), 0) FROM M_Ledger
       WHERE p_Account_id IN (ACCODE, CashBankCode) AND COMPCODE = p_CompId AND YEARID = p_YearId) Entries
   FROM Acc_Ledger_Master WHERE Account_id = p_Account_id) b$$
--- The SearchParam of GetData and GetData_Search is a whole condition on acc (the BAL adds the company's).
+-- The SearchParam of GetData and GetData_Search is a whole condition on acc (GetDataTable adds the company's; GetData
+-- keeps to the company's ledgers and those in all firms, as GetTDSPARTYDataTable adds none).
 CREATE PROCEDURE M_Acc_Ledger_Master_GetData(p_SearchParam TEXT, p_CompId INT, p_YearId INT)
   EXECUTE IMMEDIATE CONCAT('SELECT acc.*, g.LedgerGroup_Name FROM Acc_Ledger_Master acc LEFT JOIN M_LedgerGroupMaster g
-    ON g.LedgerGroup_Id = acc.Group_Id WHERE ', IFNULL(NULLIF(p_SearchParam, ''), '1=1'))$$
+    ON g.LedgerGroup_Id = acc.Group_Id WHERE (acc.Comp_Id = ? OR acc.InAllFirm = 1) AND ', IFNULL(NULLIF(p_SearchParam, ''), '1=1'))
+  USING p_CompId$$
 CREATE PROCEDURE M_Acc_Ledger_Master_GetData_Search(p_SearchParam TEXT, p_CompId INT, p_YearId INT)
   EXECUTE IMMEDIATE CONCAT('SELECT acc.Account_id, acc.Account_Name, acc.Account_Code, g.LedgerGroup_Name, acc.Address1,
     acc.City_Id, acc.GST_TIN_NO, acc.Mobile_No FROM Acc_Ledger_Master acc LEFT JOIN M_LedgerGroupMaster g

@@ -139,7 +139,8 @@ CREATE PROCEDURE Getimpdblist()
   ORDER BY SCHEMA_NAME$$
 
 -- Copies into this database the rows of IMPGAIN's tables (those that share a one-column key with a table here)
--- whose key is not here yet, noting each key; @RetVal: the rows copied. Table and column names are quoted in.
+-- whose key is not here yet, noting each key; @RetVal: the rows copied. Table and column names are quoted in. Without
+-- IMPGAIN it fails, as SQL Server does on a database that is not there.
 -- The BAL reads success from the rows the CALL reports, its last statement's (so too for UNDO_IMPORT_DATABASE).
 CREATE PROCEDURE IMPORT_DATABASE(INOUT p_RetVal BIGINT, p_IMPDBNAME VARCHAR(200))
 BEGIN
@@ -149,6 +150,9 @@ BEGIN
     WHERE h.TABLE_SCHEMA = DATABASE() AND h.COLUMN_KEY = 'PRI' AND h.TABLE_NAME NOT IN ('import_history', 'import_rows')
     GROUP BY h.TABLE_NAME HAVING COUNT(*) = 1;
   DECLARE CONTINUE HANDLER FOR NOT FOUND SET done = 1;
+  IF NOT EXISTS (SELECT 1 FROM information_schema.SCHEMATA WHERE SCHEMA_NAME = 'impgain') THEN
+    SIGNAL SQLSTATE '42000' SET MYSQL_ERRNO = 911, MESSAGE_TEXT = 'Database ''IMPGAIN'' does not exist.';
+  END IF;
   SET p_RetVal = 0, @n = p_IMPDBNAME, SESSION group_concat_max_len = 65535;
   OPEN c;
   l: LOOP

@@ -20,8 +20,9 @@ BEGIN
 END$$
 CREATE PROCEDURE M_ColorMaster_GetData(p_SearchParam TEXT)
   EXECUTE IMMEDIATE CONCAT('SELECT * FROM M_ColorMaster WHERE 1=1 ', IFNULL(p_SearchParam, ''))$$
--- The company's colours that SearchParam picks; these tables hold no stock, so the other filters go unused.
+-- The company's colours that SearchParam picks, each with its stock (POPup_Stock) of the quality, location and size.
 CREATE PROCEDURE POPup_Color(p_SearchParam TEXT, p_CompId INT, p_QualityId INT, p_LocationId INT, p_ColorId INT, p_SizeId INT,
   p_D_VNO INT, p_BOOKVNO INT, p_GstDate DATETIME)
-  EXECUTE IMMEDIATE CONCAT('SELECT Color_Id, Color_Name FROM M_ColorMaster WHERE Company_Id = ? ', IFNULL(p_SearchParam, '')) USING p_CompId$$
+  EXECUTE IMMEDIATE CONCAT('SELECT Color_Id, Color_Name, POPup_Stock(?, ?, ?, Color_Id, ?, 0, ?) Stock FROM M_ColorMaster
+    WHERE Company_Id = ? ', IFNULL(p_SearchParam, '')) USING p_CompId, p_QualityId, p_LocationId, p_SizeId, p_D_VNO, p_CompId$$
 DELIMITER ;

@@ -98,20 +98,24 @@ CREATE PROCEDURE M_Item_GSTRATE_GetData(p_Item_Id INT, p_Date DATETIME)
 CREATE PROCEDURE Get_RateFormula(p_QualityId INT, p_GstDate DATETIME)
   SELECT i.Item_Id, i.Rate_Formula, i.Rate_Per, i.Cut, IFNULL(g.Gst, i.Gst) Gst, IFNULL(g.CESS, i.CESS) CESS FROM M_Item i
   LEFT JOIN M_Item_GST g ON g.Id = M_Item_GST_On(i.Item_Id, p_GstDate) WHERE i.Item_Id = p_QualityId$$
--- The company's items with the GST on p_GstDate and the stock: opening plus QTY of lines of PURCHASE... books, less SALE...
--- books' (Rpt_Out), at the location, colour and size (0: any), leaving out line p_D_VNO (the one being edited). QualityId,
--- BOOKVNO unused.
+-- The company's stock for the popups: QTY of lines of PURCHASE... books, less SALE... books' (Rpt_Out), of the quality,
+-- location, colour, size and design (0: any), leaving out line p_D_VNO (the one being edited).
+CREATE FUNCTION POPup_Stock(p_CompId INT, p_QualityId INT, p_LocationId INT, p_ColorId INT, p_SizeId INT, p_DesignId INT,
+  p_D_VNO INT) RETURNS DECIMAL(18,3) READS SQL DATA
+  RETURN (SELECT IFNULL(SUM(IF(Rpt_Out(b.Book_Type), -d.QTY, d.QTY)), 0) FROM D_Trans d JOIN M_Trans m ON m.VNO = d.TRANVNO
+    JOIN Book_Setting b ON b.BOOKVNO = m.BOOKVNO WHERE Rpt_Out(b.Book_Type) IS NOT NULL AND m.COMPCODE = p_CompId
+    AND IFNULL(p_QualityId, 0) IN (0, d.QUALVNO) AND IFNULL(p_LocationId, 0) IN (0, m.LOCATVNO)
+    AND IFNULL(p_ColorId, 0) IN (0, d.COLOVNO) AND IFNULL(p_SizeId, 0) IN (0, d.SIZEVNO)
+    AND IFNULL(p_DesignId, 0) IN (0, d.DESIGNVNO) AND d.D_VNO <> IFNULL(p_D_VNO, 0))$$
+-- The company's items with the GST on p_GstDate and the stock: opening plus POPup_Stock at the location, colour and size.
+-- QualityId, BOOKVNO unused.
 CREATE PROCEDURE POPup_Quality(p_SearchParam TEXT, p_CompId INT, p_QualityId INT, p_LocationId INT, p_ColorId INT,
   p_SizeId INT, p_D_VNO INT, p_BOOKVNO INT, p_GstDate DATETIME)
   EXECUTE IMMEDIATE CONCAT('SELECT i.Item_Id, i.Item_Name, i.Item_Code, i.HSN_No, u.Unit_Name, i.Purchase_Rate, i.Sale_Rate,
-    IFNULL(g.Gst, i.Gst) Gst, IFNULL(g.CESS, i.CESS) CESS, IFNULL(i.Opn_Bal, 0) + (SELECT IFNULL(SUM(IF(Rpt_Out(b.Book_Type),
-    -d.QTY, d.QTY)), 0) FROM D_Trans d JOIN M_Trans m ON m.VNO = d.TRANVNO JOIN Book_Setting b ON b.BOOKVNO = m.BOOKVNO
-    WHERE Rpt_Out(b.Book_Type) IS NOT NULL AND d.QUALVNO = i.Item_Id AND m.COMPCODE = ?
-    AND ? IN (0, m.LOCATVNO) AND ? IN (0, d.COLOVNO) AND ? IN (0, d.SIZEVNO) AND d.D_VNO <> ?) Stock
+    IFNULL(g.Gst, i.Gst) Gst, IFNULL(g.CESS, i.CESS) CESS, IFNULL(i.Opn_Bal, 0) + POPup_Stock(?, i.Item_Id, ?, ?, ?, 0, ?) Stock
     FROM M_Item i LEFT JOIN M_Unit u ON u.Unit_Id = i.Unit_Id LEFT JOIN M_Item_GST g ON g.Id = M_Item_GST_On(i.Item_Id, ?)
     WHERE i.Company_Id = ? ', IFNULL(p_SearchParam, ''))
-  USING p_CompId, IFNULL(p_LocationId, 0), IFNULL(p_ColorId, 0), IFNULL(p_SizeId, 0), IFNULL(p_D_VNO, 0),
-    p_GstDate, p_CompId$$
+  USING p_CompId, p_LocationId, p_ColorId, p_SizeId, p_D_VNO, p_GstDate, p_CompId$$
 CREATE PROCEDURE POPup_QualityGROUP(p_SearchParam TEXT)
   EXECUTE IMMEDIATE CONCAT('SELECT Item_Group_Id, Item_Group_Name FROM M_Item_Group WHERE 1=1 ', IFNULL(p_SearchParam, ''))$$
 DELIMITER ;

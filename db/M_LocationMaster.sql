@@ -28,9 +28,10 @@ BEGIN
 END$$
 CREATE PROCEDURE M_LocationMaster_GetData(p_SearchParam TEXT)
   EXECUTE IMMEDIATE CONCAT('SELECT * FROM M_LocationMaster WHERE 1=1 ', IFNULL(p_SearchParam, ''))$$
--- The company's locations that SearchParam picks; these tables hold no stock, so the other filters go unused.
+-- The company's locations that SearchParam picks, each with its stock (POPup_Stock) of the quality, colour and size.
 CREATE PROCEDURE POPup_Location(p_SearchParam TEXT, p_CompId INT, p_QualityId INT, p_LocationId INT, p_ColorId INT, p_SizeId INT,
   p_D_VNO INT, p_BOOKVNO INT, p_GstDate DATETIME)
-  EXECUTE IMMEDIATE CONCAT('SELECT Location_Id, Location_Name FROM M_LocationMaster WHERE Company_Id = ? ', IFNULL(p_SearchParam, ''))
-    USING p_CompId$$
+  EXECUTE IMMEDIATE CONCAT('SELECT Location_Id, Location_Name, POPup_Stock(?, ?, Location_Id, ?, ?, 0, ?) Stock
+    FROM M_LocationMaster WHERE Company_Id = ? ', IFNULL(p_SearchParam, ''))
+    USING p_CompId, p_QualityId, p_ColorId, p_SizeId, p_D_VNO, p_CompId$$
 DELIMITER ;

@@ -28,8 +28,10 @@ CREATE PROCEDURE M_Size_GetData(p_SearchParam TEXT)
 -- The next Size_Id.
 CREATE PROCEDURE M_Size_GetMaxOrder()
   SELECT IFNULL(MAX(Size_Id), 0) + 1 AS MaxNo FROM M_Size$$
--- Sizes are of no company and hold no stock: the popup lists those SearchParam picks; the other filters go unused.
+-- Sizes are of no company: the popup lists those SearchParam picks, each with the company's stock (POPup_Stock) of the
+-- quality, location and colour.
 CREATE PROCEDURE POPup_Size(p_SearchParam TEXT, p_CompId INT, p_QualityId INT, p_LocationId INT, p_ColorId INT, p_SizeId INT,
   p_D_VNO INT, p_BOOKVNO INT, p_GstDate DATETIME)
-  EXECUTE IMMEDIATE CONCAT('SELECT Size_Id, Size_Name FROM M_Size WHERE 1=1 ', IFNULL(p_SearchParam, ''))$$
+  EXECUTE IMMEDIATE CONCAT('SELECT Size_Id, Size_Name, POPup_Stock(?, ?, ?, ?, Size_Id, 0, ?) Stock FROM M_Size WHERE 1=1 ',
+    IFNULL(p_SearchParam, '')) USING p_CompId, p_QualityId, p_LocationId, p_ColorId, p_D_VNO$$
 DELIMITER ;

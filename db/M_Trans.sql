@@ -257,12 +257,14 @@ BEGIN
       AND d.TRANVNO <> p_VNO) OR EXISTS (SELECT 1 FROM D_Ledger WHERE BILLVNO = p_VNO);
 END$$
 
--- The number of other transactions with the bill number in the book, company and year (0: free).
+-- The number of other transactions with the bill number in the book, company and year (0: free); in a PURCHASE... book
+-- only the same supplier's (p_ACCODE) bills count. BillNoSeries is not read: BILLNO holds the number.
 CREATE PROCEDURE M_Trans_INVNOCHECK(INOUT p_RetVal BIGINT, p_VNO INT, p_BOOKVNO INT, p_ACCODE INT, p_BILLNO VARCHAR(50),
   p_COMPCODE INT, p_YEARID INT, p_BillNoSeries INT, p_BillNoPrefix VARCHAR(20))
 BEGIN
   SELECT COUNT(*) INTO p_RetVal FROM M_Trans WHERE BOOKVNO = p_BOOKVNO AND COMPCODE = p_COMPCODE AND YEARID = p_YEARID
-    AND BILLNO = p_BILLNO AND IFNULL(BillNoPrefix, '') = IFNULL(p_BillNoPrefix, '') AND VNO <> IFNULL(p_VNO, 0);
+    AND BILLNO = p_BILLNO AND IFNULL(BillNoPrefix, '') = IFNULL(p_BillNoPrefix, '') AND VNO <> IFNULL(p_VNO, 0)
+    AND (ACCODE = p_ACCODE OR IFNULL((SELECT Book_Type FROM Book_Setting WHERE BOOKVNO = p_BOOKVNO), '') NOT LIKE 'PURCHASE%');
 END$$
 
 -- Blocked: the entry date is on or before the party's lock date.
@@ -440,13 +442,16 @@ BEGIN
     LEFT JOIN M_City ON M_City.City_Id = Acc_Ledger_Master.City_Id
     LEFT JOIN M_State ON M_State.State_Id = Acc_Ledger_Master.State_Id', p_PartyStr, ' ORDER BY Acc_Ledger_Master.Account_Name');
 END$$
--- Numbers the book's bills 1, 2, ... in date order: BillNoSeries, and BILLNO as its prefix and number.
+-- Numbers the book's bills 1, 2, ... in date order: BillNoSeries, and BILLNO as its prefix and number, also in the vouchers
+-- that settled them (D_Ledger).
 CREATE PROCEDURE UPDATE_RENUMBERING(INOUT p_RetVal BIGINT, p_COMPID INT, p_YEARID INT, p_BOOKVNO INT)
 BEGIN
   UPDATE M_Trans t JOIN (SELECT VNO, ROW_NUMBER() OVER (ORDER BY EDATE, VNO) n FROM M_Trans WHERE COMPCODE = p_COMPID
     AND YEARID = p_YEARID AND BOOKVNO = p_BOOKVNO) r ON r.VNO = t.VNO
   SET t.BillNoSeries = r.n, t.BILLNO = CONCAT(IFNULL(t.BillNoPrefix, ''), r.n);
   SET p_RetVal = ROW_COUNT();
+  UPDATE D_Ledger d JOIN M_Trans t ON t.VNO = d.BILLVNO SET d.BILLNO = t.BILLNO
+  WHERE t.COMPCODE = p_COMPID AND t.YEARID = p_YEARID AND t.BOOKVNO = p_BOOKVNO;
 END$$
 -- Numbers the book's vouchers (TRANVNO) 1, 2, ... in date order.
 CREATE PROCEDURE UPDATE_RENUMBERING_MLEDGER(INOUT p_RetVal BIGINT, p_COMPID INT, p_YEARID INT, p_BOOKVNO INT)
@@ -561,7 +566,8 @@ BEGIN
   END IF;
   SET p_RetVal = ROW_COUNT();
 END$$
--- p_SearchParam is the year id. Every ledger's Debit and Credit: the year's entries on each side, as GetAccBalance sides them.
+-- p_SearchParam is the year id. Debit and Credit of the year's company's ledgers (and those in all firms): the year's entries
+-- on each side, as GetAccBalance sides them.
 CREATE PROCEDURE All_Update_Acc_Credit_Debit(INOUT p_RetVal BIGINT, p_SearchParam TEXT)
 BEGIN
   UPDATE Acc_Ledger_Master a SET
@@ -570,7 +576,8 @@ BEGIN
       AND a.Account_id = IF(PayRecType LIKE 'R%', CashBankCode, ACCODE)),
     Credit = (SELECT IFNULL(SUM(NETAMT), 0) FROM M_Trans WHERE ACCODE = a.Account_id AND YEARID = p_SearchParam
       AND Book_Sign(BOOKVNO) = -1) + (SELECT IFNULL(SUM(AMOUNT), 0) FROM M_Ledger WHERE YEARID = p_SearchParam
-      AND a.Account_id = IF(PayRecType LIKE 'R%', ACCODE, CashBankCode));
+      AND a.Account_id = IF(PayRecType LIKE 'R%', ACCODE, CashBankCode))
+  WHERE a.InAllFirm = 1 OR a.Comp_Id = (SELECT Comp_Id FROM FinancialYear_Master WHERE FYear_Id = p_SearchParam);
   SET p_RetVal = ROW_COUNT();
 END$$
 DELIMITER ;

@@ -117,7 +117,7 @@ CREATE PROCEDURE GET_LEDGER_REPORT(p_CompId INT, p_SearchParam TEXT, p_RptType1 
   p_YearId INT, p_Mnth INT, p_GroupId INT, p_FromDateField DATE, p_ToDateField DATE, p_P_YearData INT, p_pnlledger INT)
 BEGIN
   CALL Rpt_Entries(p_CompId, p_YearId, p_SearchParam);
-  DELETE FROM E WHERE IFNULL(p_GroupId, 0) NOT IN (0, Group_Id);
+  DELETE FROM E WHERE IFNULL(p_GroupId, 0) NOT IN (0, IFNULL(Group_Id, 0));
   CALL Rpt_Balances(p_FromDateField, p_ToDateField);
 END$$
 CREATE PROCEDURE GET_TRIAL_BAL_PRINT_REPORT(p_SearchParam TEXT, p_FromDateField DATE, p_ToDateField DATE, p_CompId INT)

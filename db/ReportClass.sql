@@ -86,10 +86,11 @@ END$$
 -- Each ledger's balance with all its entries (Closing).
 CREATE PROCEDURE Get_LedgerSummaryBalance(p_Group_Id TEXT, p_Branch_Id TEXT)
   CALL Get_AccountLedgerSummaryReport(p_Branch_Id, p_Group_Id, '1000-01-01', '9999-12-31')$$
--- The summary of the ledgers in the groups 'Cash-in-Hand' and 'Bank Accounts'.
+-- The summary of the ledgers in the groups 'Cash-in-Hand' and 'Bank Accounts' (none where there are no such groups: -1 is
+-- no group's id).
 CREATE PROCEDURE Get_CashBankSummary(p_From_Date DATETIME, p_To_Date DATETIME, p_Branch_Id TEXT)
   CALL Get_AccountLedgerSummaryReport(p_Branch_Id, IFNULL((SELECT GROUP_CONCAT(LedgerGroup_Id) FROM M_LedgerGroupMaster
-    WHERE LedgerGroup_Name IN ('Cash-in-Hand', 'Bank Accounts') AND Rpt_In(Company_Id, p_Branch_Id)), '0'), p_From_Date, p_To_Date)$$
+    WHERE LedgerGroup_Name IN ('Cash-in-Hand', 'Bank Accounts') AND Rpt_In(Company_Id, p_Branch_Id)), '-1'), p_From_Date, p_To_Date)$$
 
 -- Transactions of the branches into temporary Rpt_B: Kind their Book_Type, what vouchers settled of them
 -- (D_Ledger.BILLVNO) and what is pending.

@@ -197,6 +197,15 @@ Public Class CompanyTests
         Assert.Equal(0, Company_Master.GetUndoimpdblist("").Select("ImpDbName='imp5001'").Length)
     End Sub
 
+    ' Without IMPGAIN both take their error path, whose message box needs a display that the tests lack.
+    <Fact>
+    Public Sub ImportAndDetachFailWithoutImpgain()
+        CommonTests.Execute("DROP DATABASE IF EXISTS IMPGAIN")
+        Assert.Throws(Of TypeInitializationException)(Function() Company_Master.DetachImpGain())
+        Assert.Throws(Of TypeInitializationException)(Function() Company_Master.IMPORTDATABASE("", "", "", "none5001"))
+        Assert.Equal(0, Company_Master.GetUndoimpdblist("").Select("ImpDbName='none5001'").Length)
+    End Sub
+
     <Fact>
     Public Sub DatabaseAttachedRunsTheScriptsOnceInMaster()
         Dim db = New SqlConnectionStringBuilder(SqlHelper.GetConnection()).InitialCatalog, m = SqlHelper.GetMasterConnection()

@@ -92,6 +92,25 @@ Public Class ItemTests
     End Sub
 
     <Fact>
+    Public Sub ColourSizeDesignAndLocationPopupsGiveEachRowItsStock()
+        Dim id As Integer = CInt(New M_Item().Insert(NewItem("S" & Tag, Rates())))
+        Dim color As Long = New M_ColorMaster().Insert(New M_ColorMaster_Model With {.Color_Name = "C" & Tag, .Company_Id = 6001})
+        Dim size As Long = New M_Size().Insert(New M_Size_Model With {.Size_Name = "S" & Tag})
+        Dim design As Long = New M_DesignMaster().Insert(New M_DesignMaster_Model With {.Design_Name = "D" & Tag, .Company_Id = 6001})
+        Dim loc As Long = New M_LocationMaster().Insert(New M_LocationMaster_Model With {.Location_Name = "L" & Tag, .Company_Id = 6001, .LGST_TIN_NO = "", .LAddress1 = "", .LPin_No = ""})
+        Dim pur As Integer = CommonTests.NewId("INSERT INTO Book_Setting (Book_Type) VALUES ('PURCHASE'), ('SALE')")
+        Dim bought As Integer = Line(id, pur, 7D, 1D, ""), sold As Integer = Line(id, pur + 1, 3D, 1D, "")
+        CommonTests.Execute("UPDATE D_Trans d JOIN M_Trans m ON m.VNO = d.TRANVNO SET d.COLOVNO=@p2, d.SIZEVNO=@p3, d.DESIGNVNO=@p4, m.LOCATVNO=@p5 " &
+            "WHERE d.D_VNO IN (@p0, @p1)", bought, sold, color, size, design, loc)
+        Dim stock = Function(t As DataTable) CDec(t.Rows(0)("Stock"))
+        Assert.Equal(4D, stock(M_ColorMaster.POPup_Color(" AND Color_Id=" & color, id, loc, 0, size, 0, 0, "")))
+        Assert.Equal(7D, stock(M_Size.POPup_Size(" AND Size_Id=" & size, id, 0, color, 0, sold, 0, "")))
+        Assert.Equal(4D, stock(M_DesignMaster.POPup_Design(" AND Design_Id=" & design, id, loc, 0, 0, 0, 0, "")))
+        Assert.Equal(4D, stock(M_LocationMaster.POPup_Location(" AND Location_Id=" & loc, id, 0, color, size, 0, 0, "")))
+        Assert.Equal(0D, stock(M_LocationMaster.POPup_Location(" AND Location_Id=" & loc, id + 1, 0, 0, 0, 0, 0, "")))
+    End Sub
+
+    <Fact>
     Public Sub PartyLastDetailIsTheLatestLine()
         Dim id As Integer = CInt(New M_Item().Insert(NewItem("L" & Tag, Rates())))
         Line(id, 6001, 1D, 100D, "old") : Line(id, 6001, 1D, 120D, "new")

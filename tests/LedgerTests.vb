@@ -100,13 +100,13 @@ Public Class LedgerTests
         CommonDAL.gCompId = 6011
         Dim cond As String = "acc.Account_Name LIKE '%" & Tag & "'"
         For Each t As DataTable In {Acc_Ledger_Master.GetDataTable(cond), Acc_Ledger_Master.GetDataTableSEARCH(cond),
-                Acc_Ledger_Master.GetMenuDataTable(" AND " & cond), Acc_Ledger_Master.GetJVLedger(" AND " & cond, 0)}
+                Acc_Ledger_Master.GetMenuDataTable(" AND " & cond), Acc_Ledger_Master.GetJVLedger(" AND " & cond, 0),
+                Acc_Ledger_Master.GetTDSPARTYDataTable(cond)}
             Assert.Equal(2, t.Rows.Count)
             Assert.Equal(1, t.Select("Account_id=" & mine).Length)
             Assert.Equal(1, t.Select("Account_id=" & anyFirm).Length)
         Next
         Assert.Equal(1, Acc_Ledger_Master.GetJVLedger(" AND " & cond, mine).Rows.Count)
-        Assert.Equal(1, Acc_Ledger_Master.GetTDSPARTYDataTable(cond & " AND acc.Comp_Id=6012 AND acc.InAllFirm=0 AND acc.Account_Id<>" & other).Rows.Count)
         Dim ds As DataSet = Acc_Ledger_Master.GetData_Master(" AND acc.Comp_Id=6012 AND " & cond)
         Assert.Equal(2, ds.Tables(0).Rows.Count)
         Assert.Equal("W1", ds.Tables(1).Rows(0)("BILLNO"))

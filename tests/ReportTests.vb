@@ -70,6 +70,8 @@ Public Class ReportTests
         Assert.Equal({980D}, Nums(ReportClass.Get_LedgerSummaryBalance(banks.ToString(), "10001"), "Closing"))
         Assert.Equal({150D, (Today - #5/10/2021#).Days}, Nums(ReportClass.Get_PartyInterestReport("PURCHASE", "10001"), "Pending", "Days"))
         Assert.Equal({60D}, Nums(ReportClass.Get_BrokerPaymentReport("2021-05-01", "2021-05-31", broker.ToString(), "10001"), "Paid"))
+        Use(10002) : Ledger("Loose")
+        Assert.Equal(0, ReportClass.Get_CashBankSummary(A1, J30, "10002").Rows.Count)
     End Sub
 
     <Fact>

@@ -79,6 +79,8 @@ Public Class TransReportTests
         Dim tb As DataTable = M_Trans.GET_TRIAL_BAL_PRINT_REPORT("", "2024-04-01", "2024-06-30").Tables(0)
         Assert.Equal(CDec(tb.Compute("SUM(Debit)", "")), CDec(tb.Compute("SUM(Credit)", "")))
         Assert.Equal(-200D, CDec(Row(M_Trans.GET_LEDGER_REPORT(Comp, "", "", "", 0, 0, "2024-04-01", "2024-06-30", 0), "Account_id", Cash)("Closing")))
+        Dim debtors As Integer = CInt(CommonTests.Query("SELECT Group_Id FROM Acc_Ledger_Master WHERE Account_id=@p0", Party).Rows(0)(0))
+        Assert.Equal({Party}, M_Trans.GET_LEDGER_REPORT(Comp, "", "", "", 0, debtors, "2024-04-01", "2024-06-30", 0).Rows.Cast(Of DataRow)().Select(Function(r) CInt(r("Account_id"))))
     End Sub
 
     <Fact>

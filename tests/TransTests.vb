@@ -114,14 +114,18 @@ Public Class TransTests
     End Sub
 
     <Fact>
-    Public Sub DuplicateBillNumberIsRefusedInTheSameBookCompanyAndYear()
+    Public Sub DuplicateBillNumberIsRefusedInTheSameBookCompanyAndYearAndForPurchasesOfTheSameSupplier()
         Dim vno As Integer = Insert(Book, "X", Dtl(1, 11, 5, 0))
-        Dim m As M_Trans_Model = Model(Book, "X", Dtl())
+        Dim m As M_Trans_Model = Model(Book, "X", Dtl()) : m._ACCODE = 7002
         Assert.Equal(1, New M_Trans().M_Trans_INVNOCHECK(m))
         m._VNO = vno
         Assert.Equal(0, New M_Trans().M_Trans_INVNOCHECK(m))
         m._VNO = 0 : m._BOOKVNO = NewBook("PURCHASE", 0)
         Assert.Equal(0, New M_Trans().M_Trans_INVNOCHECK(m))
+        Insert(m._BOOKVNO, "X", Dtl())
+        Assert.Equal(0, New M_Trans().M_Trans_INVNOCHECK(m))
+        m._ACCODE = 7001
+        Assert.Equal(1, New M_Trans().M_Trans_INVNOCHECK(m))
     End Sub
 
     Private Function VNo(comp As Integer, prefix As String) As Integer

@@ -18,7 +18,7 @@ Module Program
     ''' <summary>The T-SQL forms the project's own SQL uses, in MariaDB's words; quoted strings are left alone.</summary>
     Function Rewrite(sql As String) As String
         Dim m = Regex.Match(sql, "^\s*(?:exec(?:ute)?\s+)?sys\.sp_detach_db\s+N?'([^']*)'\s*;?\s*$", RegexOptions.IgnoreCase)
-        If m.Success Then Return "DROP DATABASE IF EXISTS `" & m.Groups(1).Value & "`"
+        If m.Success Then Return "DROP DATABASE `" & m.Groups(1).Value & "`"
         Return Regex.Replace(sql, "sys\.procedures\s+WHERE\s+object_id\s*=\s*OBJECT_ID\s*\(\s*N?'(?:\[?dbo\]?\.)?\[?([^'\]]*)\]?'\s*\)" &
             "|'(?:[^']|'')*'|(?:\[?GAINW\]?\.)?\[?\bdbo\]?\.|\[([^\]]*)\]|WITH\s*\(\s*NOLOCK\s*\)|\bISNULL\s*\(|\bCONVERT\s*\(\s*bit\s*,\s*([^()]*?)\s*\)",
             Function(x)
