@@ -14,8 +14,10 @@ CREATE FUNCTION Rpt_Out(p_Type VARCHAR(30)) RETURNS INT DETERMINISTIC
 
 -- Account entries of company p_CompId and year p_YearId (any when NULL) in temporary table E, debit in Dr, credit in Cr:
 -- ledger openings (Src 'O', dated 1900-01-01); SALE and PURCHASE bills (Src 'T'), the party debited (sale) or credited
--- with NETAMT and the book, as ledger -BOOKVNO of kind income or expense, the other side; vouchers (Src 'V') debiting
--- ACCODE and crediting CashBankCode, the reverse on a receipt (PayRecType 'R...'). SearchParam: a condition on E.
+-- with NETAMT, and on the other side the book, as ledger -BOOKVNO of kind income or expense, with NETAMT less the GST
+-- (TCGST, TSGST, TIGST, TCESS), and the GST as ledger 0 of group Duties & Taxes, 'Output GST' on sales, 'Input GST' on
+-- purchases; vouchers (Src 'V') debiting ACCODE and crediting CashBankCode, the reverse on a receipt (PayRecType 'R...').
+-- Ledger 0 is no ledger of Acc_Ledger_Master: its Account_Name tells which account it is. SearchParam: a condition on E.
 CREATE PROCEDURE Rpt_Entries(p_CompId INT, p_YearId INT, p_SearchParam TEXT)
 BEGIN
   DROP TEMPORARY TABLE IF EXISTS E0, E;
@@ -25,11 +27,14 @@ BEGIN
   FROM (SELECT 'O' Src, 0 VNO, 0 BOOKVNO, DATE('1900-01-01') EDATE, CAST('' AS CHAR(50)) BILLNO, Account_id, 0 Other_id,
       IF(DrCr = 'Cr', 0, IFNULL(Op_Balance, 0)) Dr, IF(DrCr = 'Cr', Op_Balance, 0) Cr, Comp_Id COMPCODE, NULL YEARID,
       NULL Book, NULL Book_Type, NULL Kind FROM Acc_Ledger_Master
-    UNION ALL SELECT 'T', VNO, t.BOOKVNO, DATE(EDATE), BILLNO, IF(k, ACCODE, -t.BOOKVNO), IF(k, -t.BOOKVNO, ACCODE),
-      IF(k = s, NETAMT, 0), IF(k = s, 0, NETAMT), t.COMPCODE, YEARID, IF(k, NULL, Book_Name), IF(k, NULL, Book_Type),
-      IF(k, NULL, IF(s, 'I', 'E'))
-    FROM M_Trans t JOIN (SELECT *, Book_Type = 'SALE' s FROM Book_Setting WHERE Book_Type IN ('SALE', 'PURCHASE')) b
-      ON b.BOOKVNO = t.BOOKVNO JOIN (SELECT 0 k UNION SELECT 1) k
+    UNION ALL SELECT 'T', VNO, t.BOOKVNO, DATE(EDATE), BILLNO, CASE k WHEN 0 THEN -t.BOOKVNO WHEN 1 THEN ACCODE ELSE 0 END,
+      IF(k = 1, -t.BOOKVNO, ACCODE), IF((k = 1) = s, n * NETAMT + m * g, 0), IF((k = 1) = s, 0, n * NETAMT + m * g),
+      t.COMPCODE, YEARID,
+      ELT(k + 1, Book_Name, NULL, IF(s, 'Output GST', 'Input GST')), ELT(k + 1, Book_Type, NULL, 'Duties & Taxes'),
+      ELT(k + 1, IF(s, 'I', 'E'), NULL, 'B')
+    FROM (SELECT *, IFNULL(TCGST, 0) + IFNULL(TSGST, 0) + IFNULL(TIGST, 0) + IFNULL(TCESS, 0) g FROM M_Trans) t
+      JOIN (SELECT *, Book_Type = 'SALE' s FROM Book_Setting WHERE Book_Type IN ('SALE', 'PURCHASE')) b
+      ON b.BOOKVNO = t.BOOKVNO JOIN (SELECT 0 k, 1 n, -1 m UNION SELECT 1, 1, 0 UNION SELECT 2, 0, 1) k WHERE k < 2 OR g <> 0
     UNION ALL SELECT 'V', V_id, BOOKVNO, DATE(EDATE), TRANVNO, IF(k, ACCODE, CashBankCode), IF(k, CashBankCode, ACCODE),
       IF(k XOR r, AMOUNT, 0), IF(k XOR r, 0, AMOUNT), COMPCODE, YEARID, NULL, NULL, NULL
     FROM (SELECT *, PayRecType LIKE 'R%' r FROM M_Ledger) l JOIN (SELECT 0 k UNION SELECT 1) k) x
@@ -75,13 +80,31 @@ BEGIN
     WHERE IFNULL(t.COMPCODE = p_CompId, 1)) x;
 END$$
 
+-- The company's stock into E for the P&L from p_From (from the items' openings when NULL) to p_To, valued first in first
+-- out (Rpt_Fifo) as ledger 0 of group Stock-in-Hand (Src 'S'): the opening stock (p_Open) an expense, the closing stock
+-- (p_Close) an income.
+CREATE PROCEDURE Rpt_StockEntries(p_CompId INT, p_From DATE, p_To DATE, OUT p_Open DECIMAL(18,2), OUT p_Close DECIMAL(18,2))
+BEGIN
+  CALL Rpt_Stock(p_CompId, NULL);
+  CALL Rpt_Fifo(IFNULL(p_From - INTERVAL 1 DAY, '1900-01-01'), 0);
+  SELECT IFNULL(SUM(Value), 0) INTO p_Open FROM F;
+  CALL Rpt_Fifo(p_To, 0);
+  SELECT IFNULL(SUM(Value), 0) INTO p_Close FROM F;
+  INSERT INTO E (Src, EDATE, Account_id, Account_Name, Group_Name, Kind, Dr, Cr, COMPCODE) VALUES
+    ('S', IFNULL(p_From, '1900-01-01'), 0, 'Opening Stock', 'Stock-in-Hand', 'E', p_Open, 0, p_CompId),
+    ('S', p_To, 0, 'Closing Stock', 'Stock-in-Hand', 'I', 0, p_Close, p_CompId);
+  DELETE FROM E WHERE Src = 'S' AND Dr = Cr;
+END$$
 -- P&L from p_FDate (from the first entry when NULL) to p_Date: each income and expense ledger's amount (credit less debit
--- for income, debit less credit for expense), then the totals and the net profit. RptType, Mnth, P_YearData: not used.
+-- for income, debit less credit for expense), with the opening and closing stock, then the totals and the net profit.
+-- RptType, Mnth, P_YearData: not used.
 CREATE PROCEDURE GET_PL_REPORT(p_CompId INT, p_RptType VARCHAR(50), p_YearId INT, p_Mnth INT, p_Date DATE,
   p_P_YearData INT, p_FDate DATE)
 BEGIN
+  DECLARE o, c DECIMAL(18,2);
   CALL Rpt_Entries(p_CompId, p_YearId, NULL);
   DELETE FROM E WHERE Kind = 'B' OR EDATE NOT BETWEEN IFNULL(p_FDate, EDATE) AND p_Date;
+  CALL Rpt_StockEntries(p_CompId, p_FDate, p_Date, o, c);
   SELECT IF(Kind = 'I', 'Income', 'Expense') Side, Group_Name, Account_id, Account_Name,
     SUM(IF(Kind = 'I', Cr - Dr, Dr - Cr)) Amount FROM E GROUP BY Kind, Group_Name, Account_id, Account_Name
     ORDER BY Kind DESC, Group_Name, Account_Name;
@@ -94,12 +117,18 @@ CREATE PROCEDURE GET_PL_REPORT1(p_CompId INT, p_RptType VARCHAR(50), p_YearId IN
 CREATE PROCEDURE GET_PL_REPORT_PRINT(p_CompId INT, p_RptType VARCHAR(50), p_YearId INT, p_Mnth INT, p_Date DATE,
   p_P_YearData INT)
   CALL GET_PL_REPORT(p_CompId, p_RptType, p_YearId, p_Mnth, p_Date, p_P_YearData, NULL)$$
--- Balance sheet at p_Date: each balance sheet ledger's balance and the net profit of the P&L ledgers, on the side of
--- their balance, then the totals. RptType, Mnth, P_YearData: not used.
+-- Balance sheet at p_Date: each balance sheet ledger's balance, the closing stock and the net profit of the P&L ledgers
+-- and stock, on the side of their balance, then the totals. The opening stock, which no ledger's opening balance
+-- carries, stands as the difference in opening balances. RptType, Mnth, P_YearData: not used.
 CREATE PROCEDURE GET_BALANCESHEET_REPORT(p_CompId INT, p_RptType VARCHAR(50), p_YearId INT, p_Mnth INT, p_Date DATE,
   p_P_YearData INT)
 BEGIN
+  DECLARE o, c DECIMAL(18,2);
   CALL Rpt_Entries(p_CompId, p_YearId, NULL);
+  CALL Rpt_StockEntries(p_CompId, NULL, p_Date, o, c);
+  INSERT INTO E (Src, EDATE, Account_id, Account_Name, Group_Name, Kind, Dr, Cr) VALUES
+    ('S', p_Date, 0, 'Closing Stock', 'Stock-in-Hand', 'B', c, 0),
+    ('S', '1900-01-01', 0, 'Difference in Opening Balances', 'Difference in Opening Balances', 'B', 0, o);
   DROP TEMPORARY TABLE IF EXISTS BS;
   CREATE TEMPORARY TABLE BS AS SELECT IF(Kind = 'B', Group_Name, 'Profit & Loss') Group_Name, IF(Kind = 'B', Account_id, 0)
     Account_id, IF(Kind = 'B', Account_Name, 'Net Profit') Account_Name, SUM(Dr - Cr) b FROM E WHERE EDATE <= p_Date

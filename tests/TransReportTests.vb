@@ -10,8 +10,8 @@ Public Class TransReportTests
         CommonTests.Execute("DELETE d FROM D_Trans d JOIN M_Trans t ON t.VNO = d.TRANVNO WHERE t.COMPCODE IN (9001, 9002);
               DELETE d FROM D_Ledger d JOIN M_Ledger l ON l.V_id = d.V_id WHERE l.COMPCODE IN (9001, 9002);
               DELETE FROM M_Trans WHERE COMPCODE IN (9001, 9002); DELETE FROM M_Ledger WHERE COMPCODE IN (9001, 9002);
-              DELETE FROM Acc_Ledger_Master WHERE Comp_Id = 9001; DELETE FROM M_LedgerGroupMaster WHERE Company_Id = 9001;
-              DELETE FROM Book_Setting WHERE COMPCODE IN (9001, 9002); DELETE FROM M_Item WHERE Company_Id = 9001")
+              DELETE FROM Acc_Ledger_Master WHERE Comp_Id IN (9001, 9002); DELETE FROM M_LedgerGroupMaster WHERE Company_Id IN (9001, 9002);
+              DELETE FROM Book_Setting WHERE COMPCODE IN (9001, 9002); DELETE FROM M_Item WHERE Company_Id IN (9001, 9002)")
         Party = Ledger("Party", "Sundry Debtors", "24AAAAA0000A1Z5") : Supplier = Ledger("Supplier", "Sundry Creditors", "24BBBBB0000B1Z5")
         Cash = Ledger("Cash", "Cash-in-Hand") : Bank = Ledger("Bank", "Bank Accounts") : Rent = Ledger("Rent", "Indirect Expenses")
         SaleBook = CommonTests.NewId("INSERT INTO Book_Setting (Book_Name, Book_Type, COMPCODE) VALUES ('Sales', 'SALE', @p0)", Comp)
@@ -24,24 +24,34 @@ Public Class TransReportTests
         Voucher("P", Cash, Rent, 200, #5/25/2024#)
     End Sub
 
-    Private Shared Function Ledger(name As String, group As String, Optional gstin As String = "") As Integer
-        Dim g As Integer = CommonTests.NewId("INSERT INTO M_LedgerGroupMaster (LedgerGroup_Name, Company_Id, Active) VALUES (@p0, @p1, 1)", group, Comp)
-        Return CommonTests.NewId("INSERT INTO Acc_Ledger_Master (Account_Name, Group_Id, Comp_Id, GST_TIN_NO) VALUES (@p0, @p1, @p2, @p3)", name, g, Comp, gstin)
+    Private Shared Function Ledger(name As String, group As String, Optional gstin As String = "", Optional comp As Integer = Comp) As Integer
+        Dim g As Integer = CommonTests.NewId("INSERT INTO M_LedgerGroupMaster (LedgerGroup_Name, Company_Id, Active) VALUES (@p0, @p1, 1)", group, comp)
+        Return CommonTests.NewId("INSERT INTO Acc_Ledger_Master (Account_Name, Group_Id, Comp_Id, GST_TIN_NO) VALUES (@p0, @p1, @p2, @p3)", name, g, comp, gstin)
     End Function
 
-    ' A bill of one line with 5% GST split into CGST and SGST.
+    ' A bill of one line of Item with 5% GST split into CGST and SGST.
     Private Function Trans(book As Integer, party As Integer, d As Date, qty As Decimal, rate As Decimal) As Integer
+        Return Bill(book, party, d, False, Item, qty, rate, 5D)
+    End Function
+
+    ' A bill of lines (item, qty, rate, GST %), its GST as IGST when igst, else split into CGST and SGST.
+    Private Shared Function Bill(book As Integer, party As Integer, d As Date, igst As Boolean, ParamArray l() As Decimal) As Integer
         Dim lines As New DataTable()
         For Each c In "SRNO QUALVNO COLOVNO DESIGNVNO SIZEVNO BARCODE PCS QTY RATE GROSSRATE AMOUNT GSTP CGST SGST IGST CESS REMARK1 REMARK2 REMARK3 REMARK4 AGDVNO".Split(" "c)
             lines.Columns.Add(c)
         Next
-        Dim amt As Decimal = qty * rate, tax As Decimal = amt * 0.025D
-        lines.Rows.Add(1, Item, 1, 0, 0, "", 1, qty, rate, rate, amt, 5, tax, tax, 0, 0, "", "", "", "", 0)
+        Dim gross, tax As Decimal
+        For i As Integer = 0 To l.Length - 1 Step 4
+            Dim amt As Decimal = l(i + 1) * l(i + 2), t As Decimal = amt * l(i + 3) / 100
+            lines.Rows.Add(i \ 4 + 1, l(i), 1, 0, 0, "", 1, l(i + 1), l(i + 2), l(i + 2), amt, l(i + 3), If(igst, 0, t / 2), If(igst, 0, t / 2), If(igst, t, 0), 0, "", "", "", "", 0)
+            gross += amt : tax += t
+        Next
         Dim q As New DataTable()
         q.Columns.Add("SRNO") : q.Columns.Add("TAKANO") : q.Columns.Add("PCS") : q.Columns.Add("QTY")
-        Return CInt(New M_Trans().InsertM_Trans(New M_Trans_Model With {._BOOKVNO = book, ._ACCODE = party, ._BILLNO = "B" & qty,
+        Return CInt(New M_Trans().InsertM_Trans(New M_Trans_Model With {._BOOKVNO = book, ._ACCODE = party, ._BILLNO = "B" & l(1),
             ._EDATE = d, ._DUEDATE = d, ._CHALDATE = d, ._CRDRDATE = d, ._ORDERDATE = d, ._AGAINSTDATE = d, ._TRNSDATE = d, ._ShipDate = d,
-            ._GROSSAMT = amt, ._TCGST = tax, ._TSGST = tax, ._NETAMT = amt + 2 * tax, ._Dt_Detail = lines, ._Dt_Qnty_Detail = q}))
+            ._GROSSAMT = gross, ._TCGST = If(igst, 0, tax / 2), ._TSGST = If(igst, 0, tax / 2), ._TIGST = If(igst, tax, 0),
+            ._NETAMT = gross + tax, ._Dt_Detail = lines, ._Dt_Qnty_Detail = q}))
     End Function
 
     Private Shared Sub Voucher(type As String, cashBank As Integer, acc As Integer, amt As Decimal, d As Date, ParamArray bills() As Integer)
@@ -59,14 +69,38 @@ Public Class TransReportTests
     <Fact>
     Public Sub ProfitAndLossAndBalanceSheetBalance()
         Dim pl As DataSet = M_Trans.GET_PL_REPORT(Comp, "", "", 0, "2024-06-30", 0, "2024-04-01")
-        Assert.Equal(1260D, CDec(Row(pl.Tables(0), "Account_id", -SaleBook)("Amount")))
-        Assert.Equal({1260D, 1250D, 10D}, {"Income", "Expense", "NetProfit"}.Select(Function(c) CDec(pl.Tables(1).Rows(0)(c))))
+        Assert.Equal(1200D, CDec(Row(pl.Tables(0), "Account_id", -SaleBook)("Amount")))
+        Assert.Equal({1700D, 1250D, 450D}, {"Income", "Expense", "NetProfit"}.Select(Function(c) CDec(pl.Tables(1).Rows(0)(c))))
         Dim bs As DataSet = M_Trans.GET_BALANCESHEET_REPORT_PRINT(Comp, "", "", 0, "2024-06-30", 0)
         Assert.Equal("Assets", Row(bs.Tables(0), "Account_id", Party)("Side"))
         Assert.Equal(760D, CDec(Row(bs.Tables(0), "Account_id", Party)("Amount")))
         Assert.Equal("Liabilities", Row(bs.Tables(0), "Account_id", Cash)("Side"))
-        Assert.Equal(1260D, CDec(bs.Tables(1).Rows(0)("Assets")))
-        Assert.Equal(1260D, CDec(bs.Tables(1).Rows(0)("Liabilities")))
+        Assert.Equal({1810D, 1810D}, {"Assets", "Liabilities"}.Select(Function(c) CDec(bs.Tables(1).Rows(0)(c))))
+    End Sub
+
+    ' Company Other: Cotton 10 in opening at 50, Silk none; bought Cotton 100 at 40 with Silk 50 at 100 (5% and 12% GST),
+    ' then Cotton 40 at 45; sold Cotton 30 at 60 with Silk 20 at 150, Cotton 20 at 70 (IGST), Silk 10 at 160; rent 1000 paid.
+    <Fact>
+    Public Sub ProfitIsReckonedAtTaxableValueWithStockFirstInFirstOut()
+        CommonDAL.gCompId = Other : CommonDAL.gYearId = Other
+        Dim cust As Integer = Ledger("Customer", "Sundry Debtors", comp:=Other), supp As Integer = Ledger("Supplier", "Sundry Creditors", comp:=Other)
+        Dim cotton As Integer = CommonTests.NewId("INSERT INTO M_Item (Item_Name, Opn_Bal, Opn_Rate, Company_Id) VALUES ('Cotton', 10, 50, @p0)", Other)
+        Dim silk As Integer = CommonTests.NewId("INSERT INTO M_Item (Item_Name, Company_Id) VALUES ('Silk', @p0)", Other)
+        Dim sale As Integer = CommonTests.NewId("INSERT INTO Book_Setting (Book_Name, Book_Type, COMPCODE) VALUES ('Sales', 'SALE', @p0)", Other)
+        Dim pur As Integer = CommonTests.NewId("INSERT INTO Book_Setting (Book_Name, Book_Type, COMPCODE) VALUES ('Purchases', 'PURCHASE', @p0)", Other)
+        Bill(pur, supp, #4/5/2024#, False, cotton, 100, 40, 5, silk, 50, 100, 12)
+        Bill(pur, supp, #4/20/2024#, False, cotton, 40, 45, 5)
+        Bill(sale, cust, #5/5/2024#, False, cotton, 30, 60, 5, silk, 20, 150, 12)
+        Bill(sale, cust, #5/10/2024#, True, cotton, 20, 70, 5)
+        Bill(sale, cust, #5/15/2024#, False, silk, 10, 160, 12)
+        Voucher("P", Ledger("Cash", "Cash-in-Hand", comp:=Other), Ledger("Rent", "Indirect Expenses", comp:=Other), 1000, #5/25/2024#)
+        Dim pl As DataSet = M_Trans.GET_PL_REPORT(Other, "", "", 0, "2024-06-30", 0, "2024-04-01")
+        Assert.Equal({7800D, 10800D, 500D, 6200D}, {"Sales", "Purchases", "Opening Stock", "Closing Stock"}.Select(Function(n) CDec(pl.Tables(0).Select("Account_Name='" & n & "'")(0)("Amount"))))
+        Assert.Equal({14000D, 12300D, 1700D}, {"Income", "Expense", "NetProfit"}.Select(Function(c) CDec(pl.Tables(1).Rows(0)(c))))
+        Dim bs As DataSet = M_Trans.GET_BALANCESHEET_REPORT(Other, "", "", 0, "2024-06-30", 0)
+        Assert.Equal({"Assets:Closing Stock:6200.00", "Assets:Input GST:890.00", "Liabilities:Net Profit:1700.00", "Liabilities:Output GST:712.00"},
+            bs.Tables(0).Select("Account_id=0 AND Account_Name<>'Difference in Opening Balances'", "Side, Account_Name").Select(Function(r) r("Side") & ":" & r("Account_Name") & ":" & r("Amount")))
+        Assert.Equal({15602D, 15602D}, {"Assets", "Liabilities"}.Select(Function(c) CDec(bs.Tables(1).Rows(0)(c))))
     End Sub
 
     <Fact>
@@ -118,7 +152,7 @@ Public Class TransReportTests
     <Fact>
     Public Sub DatesOutsideTheRangeAreLeftOut()
         Dim pl As DataRow = M_Trans.GET_PL_REPORT(Comp, "", "", 0, "2024-06-30", 0, "2024-05-01").Tables(1).Rows(0)
-        Assert.Equal({1260D, 200D}, {"Income", "Expense"}.Select(Function(c) CDec(pl(c))))
+        Assert.Equal({1700D, 1250D}, {"Income", "Expense"}.Select(Function(c) CDec(pl(c))))
         Assert.Equal(0, M_Trans.GET_GSTR1SUMMARY_REPORT(Comp, "2024-06-01", "2024-06-30").Rows.Count)
         Assert.Equal(45D, CDec(M_Trans.GET_STOCK_REPORT(Item, "2024-07-31").Rows(0)("Closing")))
         Assert.Equal(50D, CDec(M_Trans.GET_STOCK_REPORT(Item, "2024-06-30").Rows(0)("Closing")))
@@ -133,7 +167,7 @@ Public Class TransReportTests
         Dim book As Integer = CommonTests.NewId("INSERT INTO Book_Setting (Book_Name, Book_Type, COMPCODE) VALUES ('Other', 'SALE', @p0)", Other)
         Trans(book, Party, #5/6/2024#, 7, 20)
         CommonDAL.gCompId = Comp
-        Assert.Equal(1260D, CDec(M_Trans.GET_PL_REPORT(Comp, "", "", 0, "2024-06-30", 0, "2024-04-01").Tables(1).Rows(0)("Income")))
+        Assert.Equal(1700D, CDec(M_Trans.GET_PL_REPORT(Comp, "", "", 0, "2024-06-30", 0, "2024-04-01").Tables(1).Rows(0)("Income")))
         Assert.Equal(760D, CDec(Row(M_Trans.GET_TRIAL_BAL_PRINT_REPORT("", "2024-04-01", "2024-06-30").Tables(0), "Account_id", Party)("Closing")))
         Assert.Equal(50D, CDec(M_Trans.GET_STOCK_REPORT(Item, "2024-06-30").Rows(0)("Closing")))
         Assert.Equal(1200D, CDec(M_Trans.GET_GSTR1SUMMARY_REPORT(Comp, "2024-05-01", "2024-05-31").Rows(0)("Taxable")))
