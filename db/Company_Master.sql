@@ -84,6 +84,13 @@ CREATE FUNCTION Default_Groups() RETURNS TEXT DETERMINISTIC
     "Sundry Debtors","Sundry Creditors","Bank Accounts","Cash-in-Hand","Duties & Taxes","Sales Accounts",
     "Purchase Accounts","Direct Expenses","Indirect Expenses","Direct Incomes","Indirect Incomes"]'$$
 
+-- The default books, one of each type the code reckons with (name, Book_Type, the type of the book its entries are
+-- brought in against: a sale against a challan, a challan against an order, as AGBOOKVNO).
+CREATE FUNCTION Default_Books() RETURNS TEXT DETERMINISTIC
+  RETURN '[["Sale","SALE","SALE CHALLAN"],["Sale Challan","SALE CHALLAN","SALE ORDER"],["Sale Order","SALE ORDER",null],
+    ["Purchase","PURCHASE","PURCHASE CHALLAN"],["Purchase Challan","PURCHASE CHALLAN","PURCHASE ORDER"],
+    ["Purchase Order","PURCHASE ORDER",null],["Payment","PAYMENT",null],["Receipt","RECEIPT",null]]'$$
+
 -- Adds the ledgers (JSON [[group, name], ...]) that each company lacks, under the company's group of that name.
 CREATE PROCEDURE Default_Ledgers(INOUT p_RetVal BIGINT, p_Ledgers TEXT)
 BEGIN
@@ -96,7 +103,8 @@ BEGIN
   SET p_RetVal = p_RetVal + ROW_COUNT();
 END$$
 
--- Gives every company the default ledger groups and the Cash ledger it lacks; @RetVal: the records added.
+-- Gives every company the default ledger groups, the Cash ledger and a default book of each type it lacks, a new book
+-- brought in against the company's book of its against type; @RetVal: the records added.
 CREATE PROCEDURE ByDefault_Entry(INOUT p_RetVal BIGINT)
 BEGIN
   INSERT INTO M_LedgerGroupMaster (LedgerGroup_Name, Company_Id, Remark, Active)
@@ -105,6 +113,15 @@ BEGIN
   WHERE NOT EXISTS (SELECT 1 FROM M_LedgerGroupMaster g WHERE g.Company_Id = c.Comp_Id AND g.LedgerGroup_Name = d.n);
   SET p_RetVal = ROW_COUNT();
   CALL Default_Ledgers(p_RetVal, '[["Cash-in-Hand","Cash"]]');
+  INSERT INTO Book_Setting (Book_Name, Book_Type, COMPCODE)
+  SELECT d.n, d.t, c.Comp_Id FROM Company_Master c JOIN JSON_TABLE(Default_Books(), '$[*]' COLUMNS (n VARCHAR(100) PATH '$[0]',
+    t VARCHAR(30) PATH '$[1]')) d
+  WHERE NOT EXISTS (SELECT 1 FROM Book_Setting b WHERE b.COMPCODE = c.Comp_Id AND b.Book_Type = d.t);
+  SET p_RetVal = p_RetVal + ROW_COUNT();
+  UPDATE Book_Setting b JOIN JSON_TABLE(Default_Books(), '$[*]' COLUMNS (n VARCHAR(100) PATH '$[0]', t VARCHAR(30) PATH '$[1]',
+    ag VARCHAR(30) PATH '$[2]')) d ON d.n = b.Book_Name AND d.t = b.Book_Type
+  SET b.AGBOOKVNO = (SELECT MIN(a.BOOKVNO) FROM Book_Setting a WHERE a.COMPCODE = b.COMPCODE AND a.Book_Type = d.ag)
+  WHERE b.AGBOOKVNO IS NULL AND d.ag IS NOT NULL;
 END$$
 
 -- Gives every company the TDS ledgers it lacks; @RetVal: the ledgers added.
@@ -114,11 +131,13 @@ BEGIN
   CALL Default_Ledgers(p_RetVal, '[["Duties & Taxes","TDS Payable"],["Duties & Taxes","TDS Receivable"]]');
 END$$
 
--- @RetVal: the number of companies still lacking a default ledger group (0 when all have them).
+-- @RetVal: the number of companies still lacking a default ledger group or a book of a default type (0 when all have them).
 CREATE PROCEDURE CheckDefaultEntry(INOUT p_RetVal BIGINT)
   SET p_RetVal = (SELECT COUNT(*) FROM Company_Master c WHERE EXISTS (SELECT 1
     FROM JSON_TABLE(Default_Groups(), '$[*]' COLUMNS (n VARCHAR(100) PATH '$')) d WHERE NOT EXISTS (SELECT 1
-    FROM M_LedgerGroupMaster g WHERE g.Company_Id = c.Comp_Id AND g.LedgerGroup_Name = d.n)))$$
+    FROM M_LedgerGroupMaster g WHERE g.Company_Id = c.Comp_Id AND g.LedgerGroup_Name = d.n)) OR EXISTS (SELECT 1
+    FROM JSON_TABLE(Default_Books(), '$[*]' COLUMNS (t VARCHAR(30) PATH '$[1]')) d WHERE NOT EXISTS (SELECT 1
+    FROM Book_Setting b WHERE b.COMPCODE = c.Comp_Id AND b.Book_Type = d.t)))$$
 
 -- Records the backup database of a company's period, again in place for the same company and period; @RetVal: its id.
 CREATE PROCEDURE UPDATE_BACKUPDBNAME(INOUT p_RetVal BIGINT, p_COMPID INT, p_FROMDATE DATETIME, p_TODATE DATETIME,

@@ -34,7 +34,8 @@ CREATE TABLE D_Trans (
 CREATE TABLE D_Trans_Qnty (
   Q_VNO INT AUTO_INCREMENT PRIMARY KEY, TRANVNO INT, SRNO INT, TAKANO INT, PCS DECIMAL(18,3), QTY DECIMAL(18,3));
 -- Books (M_Trans.BOOKVNO): Book_Type SALE, PURCHASE, SALE CHALLAN, SALE ORDER, ...; AGBOOKVNO the book whose entries
--- this book's entries are brought in against. No BAL call writes it.
+-- this book's entries are brought in against. Company_Master.ByDefaultEntry (ByDefault_Entry) gives each company its
+-- default books; no other BAL call writes it.
 CREATE TABLE Book_Setting (
   BOOKVNO INT AUTO_INCREMENT PRIMARY KEY, Book_Name VARCHAR(200), Book_Type VARCHAR(30), AGBOOKVNO INT, COMPCODE INT);
 -- What a bill of book p_Book posts to its party (ACCODE), by the book's type (M_Trans.INOUT tells nothing): 1 a SALE

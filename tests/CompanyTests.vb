@@ -1,4 +1,5 @@
 ' Companies, years, users, login, rights, settings, mail and database upkeep (companies 5001-5099).
+<Collection("Company_Master")>
 Public Class CompanyTests
     Public Sub New()
         ' Company_Master ids come from AUTO_INCREMENT: keep them in this class's range.
@@ -34,7 +35,7 @@ Public Class CompanyTests
         Dim cm As New Company_Master, id = CInt(cm.Insert(NewCompany("Co5001 First Run", Nothing)))
         Assert.InRange(cm.CheckCompany(), 1, Long.MaxValue)
         Assert.InRange(cm.CheckDefaultEntry(), 1, Long.MaxValue)
-        Assert.InRange(cm.ByDefaultEntry(), 18, Long.MaxValue)
+        Assert.InRange(cm.ByDefaultEntry(), 26, Long.MaxValue)
         Assert.InRange(cm.ByDefaultTDSLEDGER(), 2, Long.MaxValue)
         Assert.Equal(0, cm.CheckDefaultEntry())
         Assert.Equal(0, cm.ByDefaultEntry())
@@ -43,7 +44,12 @@ Public Class CompanyTests
         Dim cash = CommonTests.Query("SELECT g.LedgerGroup_Name FROM Acc_Ledger_Master a JOIN M_LedgerGroupMaster g ON g.LedgerGroup_Id=a.Group_Id WHERE a.Comp_Id=@p0 AND a.Account_Name='Cash'", id)
         Assert.Equal("Cash-in-Hand", cash.Rows(0)(0))
         Assert.Equal(3, CommonTests.Query("SELECT 1 FROM Acc_Ledger_Master WHERE Comp_Id=@p0", id).Rows.Count)
-        CommonTests.Execute("DELETE FROM Acc_Ledger_Master WHERE Comp_Id=@p0; DELETE FROM M_LedgerGroupMaster WHERE Company_Id=@p0", id)
+        Dim books = M_Trans.GetBook_Setting(" AND COMPCODE=" & id).Rows.Cast(Of DataRow)()
+        Assert.Equal({"Sale SALE", "Sale Challan SALE CHALLAN", "Sale Order SALE ORDER", "Purchase PURCHASE", "Purchase Challan PURCHASE CHALLAN",
+            "Purchase Order PURCHASE ORDER", "Payment PAYMENT", "Receipt RECEIPT"}, books.Select(Function(b) b("Book_Name") & " " & b("Book_Type")))
+        Assert.Equal({"Y", "N", "Y", "N"}, {0, 1, 3, 4}.Select(Function(i) M_Trans.Get_agnstbIsChlnType(CInt(books(i)("BOOKVNO")))))
+        Assert.Equal({"SALE ORDER", "PURCHASE ORDER"}, {1, 4}.Select(Function(i) books.Single(Function(b) b("BOOKVNO").Equals(books(i)("AGBOOKVNO")))("Book_Type")))
+        CommonTests.Execute("DELETE FROM Acc_Ledger_Master WHERE Comp_Id=@p0; DELETE FROM M_LedgerGroupMaster WHERE Company_Id=@p0; DELETE FROM Book_Setting WHERE COMPCODE=@p0", id)
         Company_Master.Delete(id)
     End Sub
 

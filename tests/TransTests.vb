@@ -1,3 +1,4 @@
+<Collection("Company_Master")>
 Public Class TransTests
     Private ReadOnly Tag As String = Guid.NewGuid().ToString("N").Substring(0, 10)
     Private ReadOnly Book As Integer
@@ -60,8 +61,13 @@ Public Class TransTests
 
     <Fact>
     Public Sub EnteredTransactionIsReopenedWithItsLinesAndTheFormsSettings()
-        Dim vno As Integer = Insert(Book, "A", Dtl(1, 11, 5, 0, 2, 12, 3, 0), Qn(1, 1, 2.5, 1, 2, 2.5))
-        Dim ds As DataSet = M_Trans.TRANLOAD(" AND Book_Setting.BOOKVNO=" & Book, " AND 1=0", " AND Book_Design.BOOKVNO=" & Book, " AND M_Trans.BOOKVNO=" & Book)
+        ' In the Sale book that a new company gets from its first-run defaults.
+        Dim comp As Long = New Company_Master().Insert(New Company_Master_Model With {.Comp_Name = "Co" & Tag, .Active = True, .GSTDATE = #4/1/2020#})
+        Call New Company_Master().ByDefaultEntry()
+        CommonDAL.gCompId = CInt(comp)
+        Dim book As Integer = CInt(M_Trans.TRANLOAD(" AND COMPCODE=" & comp & " AND Book_Type='SALE'", "", "", "").Tables(0).Rows(0)("BOOKVNO"))
+        Dim vno As Integer = Insert(book, "A", Dtl(1, 11, 5, 0, 2, 12, 3, 0), Qn(1, 1, 2.5, 1, 2, 2.5))
+        Dim ds As DataSet = M_Trans.TRANLOAD(" AND Book_Setting.BOOKVNO=" & book, " AND 1=0", " AND Book_Design.BOOKVNO=" & book, " AND M_Trans.BOOKVNO=" & book)
         Assert.Equal({1, 0, 0, 1}, Sizes(ds))
         Assert.Equal("SALE", ds.Tables(0).Rows(0)("Book_Type"))
         Assert.Equal(vno, CInt(ds.Tables(3).Rows(0)("VNO")))
@@ -70,8 +76,9 @@ Public Class TransTests
         Assert.Equal("A" & Tag, ds.Tables(0).Rows(0)("BILLNO"))
         Assert.Equal(3D, CDec(ds.Tables(1).Rows(1)("QTY")))
         Assert.Equal(100D, CDec(M_Trans.GetDataTable(" AND M_Trans.VNO=" & vno, "1").Rows(0)("OUTAMT")))
-        Assert.Equal(2, M_Trans.GetDetailDataTable(Book).Rows.Count)
+        Assert.Equal(2, M_Trans.GetDetailDataTable(book).Rows.Count)
         Assert.Equal(2, M_Trans.GetVoucherDetail(vno, "T").Tables(1).Rows.Count)
+        Company_Master.Delete(CInt(comp))
     End Sub
 
     <Fact>
