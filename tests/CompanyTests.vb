@@ -7,7 +7,7 @@ Public Class CompanyTests
         CommonDAL.gCompId = 5001 : CommonDAL.gYearId = 5001 : CommonDAL.gLogId = 0
     End Sub
 
-    Private Shared Function NewCompany(name As String, logo As Byte()) As Model.Company_Master_Model
+    Friend Shared Function NewCompany(name As String, logo As Byte()) As Model.Company_Master_Model
         Return New Model.Company_Master_Model With {.Comp_Name = name, .Company_Logo = logo, .Active = True, .GSTDATE = #4/1/2020#}
     End Function
 

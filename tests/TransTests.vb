@@ -62,7 +62,7 @@ Public Class TransTests
     <Fact>
     Public Sub EnteredTransactionIsReopenedWithItsLinesAndTheFormsSettings()
         ' In the Sale book that a new company gets from its first-run defaults.
-        Dim comp As Long = New Company_Master().Insert(New Company_Master_Model With {.Comp_Name = "Co" & Tag, .Active = True, .GSTDATE = #4/1/2020#})
+        Dim comp As Long = New Company_Master().Insert(CompanyTests.NewCompany("Co" & Tag, Nothing))
         Call New Company_Master().ByDefaultEntry()
         CommonDAL.gCompId = CInt(comp)
         Dim book As Integer = CInt(M_Trans.TRANLOAD(" AND COMPCODE=" & comp & " AND Book_Type='SALE'", "", "", "").Tables(0).Rows(0)("BOOKVNO"))

@@ -34,15 +34,19 @@ Module Program
     ''' with / - or . between, year first (yyyy-MM-dd), yyyyMMdd, or a month's name ("May 6 2024"), each with an
     ''' optional time; a blank text is 1900-01-01. Nothing where the text is no date.</summary>
     Function SqlDate(text As String) As Object
-        If text.Trim() = "" Then Return New DateTime(1900, 1, 1)
-        Dim days = {"M/d/yyyy", "M-d-yyyy", "M.d.yyyy", "M/d/yy", "M-d-yy", "M.d.yy", "yyyy-M-d", "yyyy/M/d", "yyyy.M.d", "yyyyMMdd",
-                    "MMM d yyyy", "MMMM d yyyy", "MMM d, yyyy", "MMMM d, yyyy", "d MMM yyyy", "d MMMM yyyy", "yyyy-MM-ddTHH:mm:ss.FFFFFFF"}
-        Dim times = {"", " H:mm", " H:mm:ss.FFFFFFF", " h:mmtt", " h:mm:ss.FFFFFFFtt", " h:mm tt", " h:mm:ss.FFFFFFF tt"}
+        text = text.Trim()
+        If text = "" Then Return New DateTime(1900, 1, 1)
         Dim result As DateTime
-        If DateTime.TryParseExact(text.Trim(), days.SelectMany(Function(d) times.Select(Function(t) d & t)).ToArray(), UsEnglish,
-                                  DateTimeStyles.AllowWhiteSpaces, result) Then Return result
+        If DateTime.TryParseExact(text, DateForms, UsEnglish, DateTimeStyles.AllowWhiteSpaces, result) Then Return result
         Return Nothing
     End Function
+
+    ''' <summary>The forms SqlDate reads: each form of the day, alone or with a time.</summary>
+    ReadOnly DateForms As String() = (
+        From d In {"M/d/yyyy", "M-d-yyyy", "M.d.yyyy", "M/d/yy", "M-d-yy", "M.d.yy", "yyyy-M-d", "yyyy/M/d", "yyyy.M.d", "yyyyMMdd",
+                   "MMM d yyyy", "MMMM d yyyy", "MMM d, yyyy", "MMMM d, yyyy", "d MMM yyyy", "d MMMM yyyy", "yyyy-MM-ddTHH:mm:ss.FFFFFFF"}
+        From t In {"", " H:mm", " H:mm:ss.FFFFFFF", " h:mmtt", " h:mm:ss.FFFFFFFtt", " h:mm tt", " h:mm:ss.FFFFFFF tt"}
+        Select d & t).ToArray()
 
     ''' <summary>Invariant names of months, two-digit years up to 2049 as on SQL Server.</summary>
     ReadOnly UsEnglish As CultureInfo = MakeUsEnglish()
