@@ -41,16 +41,16 @@ BEGIN
   SET @Rpt_Open = IFNULL((SELECT IF(DrCr = 'Cr', -1, 1) * IFNULL(Op_Balance, 0) FROM Acc_Ledger_Master WHERE Account_id = p_Ledger), 0)
     + (SELECT IFNULL(SUM(Debit - Credit), 0) FROM Rpt_E WHERE Account_id = p_Ledger AND DATE(EDATE) < DATE(p_From));
 END$$
--- The ledger's entries between the dates (of p_Type where given), each with the balance after it; the opening first
--- when p_WithOpening.
+-- The ledger's entries between the dates (of p_Type where given), each with the balance after it over all of the
+-- period's entries; the opening first when p_WithOpening.
 CREATE PROCEDURE Rpt_Ledger(p_Ledger INT, p_From DATETIME, p_To DATETIME, p_Type VARCHAR(10), p_WithOpening TINYINT)
 BEGIN
   CALL Rpt_Open(p_Ledger, p_From);
   IF p_WithOpening THEN SELECT p_Ledger Account_id, CAST(@Rpt_Open AS DECIMAL(18,2)) Opening; END IF;
-  SELECT EDATE, Kind, Id, Type, Bill_No, Debit, Credit,
+  SELECT * FROM (SELECT EDATE, Kind, Id, Type, Bill_No, Debit, Credit,
     CAST(@Rpt_Open + SUM(Debit - Credit) OVER (ORDER BY EDATE, Kind, Id) AS DECIMAL(18,2)) Balance
-  FROM Rpt_E WHERE Account_id = p_Ledger AND DATE(EDATE) BETWEEN DATE(p_From) AND DATE(p_To)
-    AND (IFNULL(p_Type, '') = '' OR Type = p_Type) ORDER BY EDATE, Kind, Id;
+  FROM Rpt_E WHERE Account_id = p_Ledger AND DATE(EDATE) BETWEEN DATE(p_From) AND DATE(p_To)) e
+  WHERE IFNULL(p_Type, '') = '' OR Type = p_Type ORDER BY EDATE, Kind, Id;
 END$$
 CREATE PROCEDURE Get_AccountLedgerReport(p_Ledger_Id INT, p_From_Date DATETIME, p_To_Date DATETIME)
   CALL Rpt_Ledger(p_Ledger_Id, p_From_Date, p_To_Date, NULL, 1)$$

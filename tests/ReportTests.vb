@@ -62,7 +62,8 @@ Public Class ReportTests
         Entries(party, bank, broker)
         Dim ds = ReportClass.Get_AccountLedgerReport(party, #5/1/2021#, J30)
         Assert.Equal({-110D, -90D}, {Nums(ds, "Opening")(0), Nums(R(ds, 1, 1), "Balance")(0)})
-        Assert.Equal({40D}, Nums(R(ReportClass.Get_AccountLedgerOpening("Party" & Tag, "R", A1, J30), 0, 1), "Credit"))
+        ' The receipt alone, with the balance over all of the period's entries.
+        Assert.Equal({40D, -90D}, Nums(R(ReportClass.Get_AccountLedgerOpening("Party" & Tag, "R", A1, J30), 0, 1), "Credit", "Balance"))
         Assert.Equal({60D}, Nums(ReportClass.Get_LedgerMonthlyDetail(party, #5/1/2021#, #5/31/2021#), "Debit"))
         Dim cash = ReportClass.Get_CashBankSummary(A1, J30, "10001").Select("Account_id=" & bank)(0)
         Assert.Equal({1000D, 40D, 60D, 980D}, Nums(cash, "Opening", "Debit", "Credit", "Closing"))
