@@ -21,7 +21,7 @@ END$$
 CREATE PROCEDURE M_BrandMaster_GetData(p_SearchParam TEXT)
   EXECUTE IMMEDIATE CONCAT('SELECT * FROM M_BrandMaster WHERE 1=1 ', IFNULL(p_SearchParam, ''))$$
 -- The company's brands that SearchParam picks; these tables hold no stock, so the other filters go unused.
-CREATE PROCEDURE POPup_Brand(p_SearchParam TEXT, p_CompId INT, p_QualityId INT, p_LocationId INT, p_BrandId INT,
+CREATE PROCEDURE POPup_Brand(p_SearchParam TEXT, p_CompId INT, p_QualityId INT, p_LocationId INT, p_BrandId INT, p_SizeId INT,
   p_D_VNO INT, p_BOOKVNO INT, p_GstDate DATETIME)
   EXECUTE IMMEDIATE CONCAT('SELECT Brand_Id, Brand_Name FROM M_BrandMaster WHERE Company_Id = ? ', IFNULL(p_SearchParam, '')) USING p_CompId$$
 DELIMITER ;

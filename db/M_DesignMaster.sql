@@ -20,9 +20,9 @@ BEGIN
 END$$
 CREATE PROCEDURE M_DesignMaster_GetData(p_SearchParam TEXT)
   EXECUTE IMMEDIATE CONCAT('SELECT * FROM M_DesignMaster WHERE 1=1 ', IFNULL(p_SearchParam, ''))$$
--- The company's designs that SearchParam picks, each with its stock (POPup_Stock) of the quality and location.
-CREATE PROCEDURE POPup_Design(p_SearchParam TEXT, p_CompId INT, p_QualityId INT, p_LocationId INT, p_DesignId INT,
+-- The company's designs that SearchParam picks, each with its stock (POPup_Stock) of the quality, location and size.
+CREATE PROCEDURE POPup_Design(p_SearchParam TEXT, p_CompId INT, p_QualityId INT, p_LocationId INT, p_DesignId INT, p_SizeId INT,
   p_D_VNO INT, p_BOOKVNO INT, p_GstDate DATETIME)
-  EXECUTE IMMEDIATE CONCAT('SELECT Design_Id, Design_Name, POPup_Stock(?, ?, ?, 0, 0, Design_Id, ?) Stock FROM M_DesignMaster
-    WHERE Company_Id = ? ', IFNULL(p_SearchParam, '')) USING p_CompId, p_QualityId, p_LocationId, p_D_VNO, p_CompId$$
+  EXECUTE IMMEDIATE CONCAT('SELECT Design_Id, Design_Name, POPup_Stock(?, ?, ?, 0, ?, Design_Id, ?) Stock FROM M_DesignMaster
+    WHERE Company_Id = ? ', IFNULL(p_SearchParam, '')) USING p_CompId, p_QualityId, p_LocationId, p_SizeId, p_D_VNO, p_CompId$$
 DELIMITER ;

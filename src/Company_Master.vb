@@ -161,8 +161,8 @@ Public Class Company_Master
     End Function
 
     Public Shared Function DetachImpGain() As Int64
+        Dim con As New SqlConnection(SqlHelper.GetConnection)
         Try
-            Dim con As New SqlConnection(SqlHelper.GetConnection)
             con.Open()
 
             Dim sqlcmd As SqlCommand = New SqlCommand("sys.sp_detach_db 'IMPGAIN'", con)
@@ -172,6 +172,7 @@ Public Class Company_Master
 
             con.Close()
         Catch ex As Exception
+            con.Close()
             MessageBox.Show("Error In Detach Database")
             Return 0
         End Try

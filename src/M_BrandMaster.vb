@@ -8,7 +8,7 @@ Imports DAL
 ''' </summary>
 Public Class M_BrandMaster
     ''' <summary>
-    ''' Filters the popup by quality, location, brand and the two voucher numbers. GstDate is sent
+    ''' Filters the popup by quality, location, brand, size and the two voucher numbers. GstDate is sent
     ''' as text, so its format must be one the procedure accepts.
     ''' </summary>
     Public Shared Function POPup_Brand(ByVal SearchParam As String, ByVal QualityId As Integer, ByVal LocationId As Integer, ByVal BrandId As Integer, ByVal SizeId As Integer, D_VNO As Integer, BOOKVNO As Integer, GstDate As String) As DataTable
@@ -18,6 +18,7 @@ Public Class M_BrandMaster
                   New SqlParameter("@QualityId", QualityId),
                   New SqlParameter("@LocationId", LocationId),
                  New SqlParameter("@BrandId", BrandId),
+                 New SqlParameter("@SizeId", SizeId),
                  New SqlParameter("@D_VNO", D_VNO),
                  New SqlParameter("@BOOKVNO", BOOKVNO),
                  New SqlParameter("@GstDate", GstDate)

@@ -18,6 +18,7 @@ Public Class M_DesignMaster
                   New SqlParameter("@QualityId", QualityId),
                   New SqlParameter("@LocationId", LocationId),
                  New SqlParameter("@DesignId", DesignId),
+                 New SqlParameter("@SizeId", SizeId),
                 New SqlParameter("@D_VNO", D_VNO),
                  New SqlParameter("@BOOKVNO", BOOKVNO),
                  New SqlParameter("@GstDate", GstDate)

@@ -113,7 +113,7 @@ Public Class M_Item
             Dim dt As DataTable = DAL.SqlHelper.ExecuteDataset(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "POPup_Quality", pram).Tables(0)
             Return dt
         Catch ex As Exception
-
+            Throw
         End Try
     End Function
 
@@ -122,8 +122,8 @@ Public Class M_Item
     ''' this quality in this book, within the current company.
     ''' </summary>
     Public Shared Function GetPartyLast_Detail(ByVal ACCODE As Integer, ByVal QualityId As Integer, ByVal BVNO As Integer) As DataTable
+        Dim Conn As New SqlConnection(DAL.SqlHelper.GetConnection)
         Try
-            Dim Conn As New SqlConnection(DAL.SqlHelper.GetConnection)
             If Conn.State = ConnectionState.Closed Then
                 Conn.Open()
             End If
@@ -143,7 +143,8 @@ Public Class M_Item
             End If
             Return dt
         Catch ex As Exception
-
+            Conn.Close()
+            Throw
         End Try
 
     End Function
@@ -234,8 +235,8 @@ Public Class M_Item
     End Function
 
     Public Shared Function GetUQC(ByVal SearchParam As String) As DataTable
+        Dim Conn As New SqlConnection(DAL.SqlHelper.GetConnection)
         Try
-            Dim Conn As New SqlConnection(DAL.SqlHelper.GetConnection)
             If Conn.State = ConnectionState.Closed Then
                 Conn.Open()
             End If
@@ -257,7 +258,8 @@ Public Class M_Item
             End If
             Return dt
         Catch ex As Exception
-
+            Conn.Close()
+            Throw
         End Try
 
     End Function

@@ -163,7 +163,7 @@ Public Class Payment_Receipt
             Dim dt As DataTable = SqlHelper.ExecuteDataset(SqlHelper.GetConnection(), CommandType.StoredProcedure, "GetChequeNo", objParam).Tables(0)
             Return dt
         Catch ex As Exception
-
+            Throw
         End Try
 
     End Function

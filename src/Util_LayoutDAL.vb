@@ -52,6 +52,7 @@ Public Class Util_LayoutDAL
 
 
         Catch ex As Exception
+            Throw
         End Try
     End Function
 

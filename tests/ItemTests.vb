@@ -89,6 +89,7 @@ Public Class ItemTests
         Assert.Equal(14D, CDec(r("Stock")))
         Assert.Equal(17D, CDec(M_Item.POPup_Quality(" AND i.Item_Id=" & id, 0, 0, 0, 0, sold, 0, "2022-06-01").Rows(0)("Stock")))
         Assert.Equal(10D, CDec(M_Item.POPup_Quality(" AND i.Item_Id=" & id, 0, 99, 0, 0, 0, 0, "2022-06-01").Rows(0)("Stock")))
+        Assert.Throws(Of SqlException)(Function() M_Item.POPup_Quality(" AND i.Item_Id=x", 0, 0, 0, 0, 0, 0, "2022-06-01"))
     End Sub
 
     <Fact>
@@ -106,6 +107,7 @@ Public Class ItemTests
         Assert.Equal(4D, stock(M_ColorMaster.POPup_Color(" AND Color_Id=" & color, id, loc, 0, size, 0, 0, "")))
         Assert.Equal(7D, stock(M_Size.POPup_Size(" AND Size_Id=" & size, id, 0, color, 0, sold, 0, "")))
         Assert.Equal(4D, stock(M_DesignMaster.POPup_Design(" AND Design_Id=" & design, id, loc, 0, 0, 0, 0, "")))
+        Assert.Equal(0D, stock(M_DesignMaster.POPup_Design(" AND Design_Id=" & design, id, loc, 0, CInt(size) + 1, 0, 0, "")))
         Assert.Equal(4D, stock(M_LocationMaster.POPup_Location(" AND Location_Id=" & loc, id, 0, color, size, 0, 0, "")))
         Assert.Equal(0D, stock(M_LocationMaster.POPup_Location(" AND Location_Id=" & loc, id + 1, 0, 0, 0, 0, 0, "")))
     End Sub
