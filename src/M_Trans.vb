@@ -27,9 +27,7 @@ Public Class M_Trans
         Dim SqlPrams() As SqlParameter = {New SqlParameter("@Dt_Detail", objPro._Dt_Detail), RetVal}
 
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "M_Book_Design_Insert", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
 
     Public Shared Function UPGRADE_LEDGER(ByVal _Year As String) As Int64
@@ -87,9 +85,7 @@ Public Class M_Trans
         Dim SqlPrams() As SqlParameter = {New SqlParameter("@VNO", objPro._VNO), New SqlParameter("@BOOKVNO", objPro._BOOKVNO), New SqlParameter("@ACCODE", objPro._ACCODE), New SqlParameter("@BILLNO", objPro._BILLNO), New SqlParameter("@COMPCODE", CommonDAL.Get_gCompId), New SqlParameter("@YEARID", CommonDAL.Get_gYearId), New SqlParameter("@BillNoSeries ", objPro._BillNoSeries), New SqlParameter("@BillNoPrefix", objPro._BillNoPrefix), RetVal}
 
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "M_Trans_INVNOCHECK", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
 
     ''' <summary>
@@ -101,9 +97,7 @@ Public Class M_Trans
         Dim SqlPrams() As SqlParameter = {New SqlParameter("@Dt_Detail", objPro._Dt_Detail), New SqlParameter("@CompID", CommonDAL.Get_gCompId), New SqlParameter("@YearId", CommonDAL.Get_gYearId), RetVal}
 
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "Insert_GSTR2", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
     ''' <summary>
     ''' The range is given as separate month and year numbers for each end. CompId comes from the
@@ -126,9 +120,7 @@ Public Class M_Trans
         Dim SqlPrams() As SqlParameter = {New SqlParameter("@Dt_Detail", objPro._Dt_Detail), New SqlParameter("@CompID", CommonDAL.Get_gCompId), New SqlParameter("@YEARID", CommonDAL.Get_gYearId), RetVal}
 
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "Insert_BARCODEDETAIL", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
 
     ''' <summary>
@@ -140,8 +132,7 @@ Public Class M_Trans
         RetVal.Direction = ParameterDirection.InputOutput
         Dim SqlPrams() As SqlParameter = {New SqlParameter("@COMPID", CompId), New SqlParameter("@FROMDATE", FROMDATE), New SqlParameter("@TODATE", TODATE), New SqlParameter("@BACKUPDBNAME", BACKUPDBNAME), RetVal}
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "UPDATE_BACKUPDBNAME", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
 
     ''' <summary>
@@ -152,8 +143,7 @@ Public Class M_Trans
         RetVal.Direction = ParameterDirection.InputOutput
         Dim SqlPrams() As SqlParameter = {New SqlParameter("@COMPID", CommonDAL.Get_gCompId), New SqlParameter("@YEARID", CommonDAL.Get_gYearId), New SqlParameter("@BOOKVNO", BookVno), RetVal}
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "UPDATE_RENUMBERING", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
 
     ''' <summary>
@@ -165,8 +155,7 @@ Public Class M_Trans
         RetVal.Direction = ParameterDirection.InputOutput
         Dim SqlPrams() As SqlParameter = {New SqlParameter("@COMPID", CommonDAL.Get_gCompId), New SqlParameter("@YEARID", CommonDAL.Get_gYearId), New SqlParameter("@BOOKVNO", BookVno), RetVal}
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "UPDATE_RENUMBERING_MLEDGER", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
 
 
@@ -272,9 +261,7 @@ Public Class M_Trans
         RetVal}
 
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "M_Trans_Insert", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
 
     Public Function UpdateM_Trans(ByVal objPro As Model.M_Trans_Model) As Int64
@@ -377,9 +364,7 @@ Public Class M_Trans
         RetVal}
 
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "M_Trans_Update", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
 
     ''' <summary>
@@ -393,9 +378,7 @@ Public Class M_Trans
         Dim SqlPrams() As SqlParameter = {New SqlParameter("@CompId", CompId), New SqlParameter("@BillNo", BillNo), New SqlParameter("@AckNo", AckNo), New SqlParameter("@IRN", IRN), New SqlParameter("@SignedInvoice", SignedInvoice), New SqlParameter("@SignedQRCode", SignedQRCode), New SqlParameter("@EwayNo", EwayNo), New SqlParameter("@YearId", YearId), New SqlParameter("@BookVno", BookVno), RetVal}
 
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "M_Trans_Update_EInvNo", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
     Public Function M_Trans_Update_EwayNo(CompId As Integer, BillNo As String, EwayNo As String, YearId As Integer, BookVno As Integer) As Int64
         ' Only the text before the first comma is stored, so "A,B" is saved as "A". A value
@@ -407,9 +390,7 @@ Public Class M_Trans
         Dim SqlPrams() As SqlParameter = {New SqlParameter("@CompId", CompId), New SqlParameter("@BillNo", BillNo), New SqlParameter("@EwayNo", EwayNo), New SqlParameter("@YearId", YearId), New SqlParameter("@BookVno", BookVno), RetVal}
 
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "M_Trans_Update_EwayNo", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
     Public Function M_LEDGER_BRCDATE_UPDATE(ByVal VNO As Integer, ByVal BRCDATE As String) As Int64
         Dim RetVal As New SqlParameter("@RetVal", 0)
@@ -423,8 +404,7 @@ Public Class M_Trans
         RetVal}
 
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "M_LEDGER_BRCDATE_UPDATE", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
     Public Function M_LEDGER_RECONSILATION_UPDATE(ByVal ACCOUNT_ID As Integer, ByVal BRCDATE As String) As Int64
         Dim RetVal As New SqlParameter("@RetVal", 0)
@@ -437,8 +417,7 @@ Public Class M_Trans
         New SqlParameter("@RCDATE", IIf(BRCDATE = "", DBNull.Value, BRCDATE)),
         RetVal}
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "M_LEDGER_RECONSILATION_UPDATE", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
 
     Public Function M_GSTR2_RECONSILATION_UPDATE(ByVal VNO As Integer, ByVal RCDATE As String, ByVal GSTINNO As String, TAXVALUE As Double) As Int64
@@ -453,8 +432,7 @@ Public Class M_Trans
         New SqlParameter("@RCDATE", IIf(RCDATE = "", DBNull.Value, RCDATE)),
         RetVal}
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "M_GSTR2_RECONSILATION_UPDATE", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
     Public Function M_TRANSACTIONLEDGER_RECONSILATION_UPDATE(ByVal ACCOUNT_ID As Integer, ByVal BRCDATE As String, ByVal mdl As String) As Int64
         Dim RetVal As New SqlParameter("@RetVal", 0)
@@ -468,8 +446,7 @@ Public Class M_Trans
         New SqlParameter("@RCDATE", IIf(BRCDATE = "", DBNull.Value, BRCDATE)),
         RetVal}
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "M_TRANSACTIONLEDGER_RECONSILATION_UPDATE", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
 
     ''' <summary>
@@ -485,8 +462,7 @@ Public Class M_Trans
         New SqlParameter("@TF", TF),
         RetVal}
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "M_DISPLAYINOUTSTANDING_UPDATE", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
 
     ''' <summary>
@@ -499,9 +475,7 @@ Public Class M_Trans
         New SqlParameter("@COMPCODE", CommonDAL.Get_gCompId), RetVal}
 
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "M_Trans_MultipleRecordUpdate", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
 
     ''' <summary>
@@ -516,9 +490,7 @@ Public Class M_Trans
         New SqlParameter("@COMPCODE", CommonDAL.Get_gCompId), RetVal}
 
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "M_Trans_MultipleDetailRecordUpdate", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
     Public Function GetInvDtlForEway(ByVal SearchParam As String) As DataTable
         Dim SqlPrams() As SqlParameter = {New SqlParameter("@SearchParam", SearchParam)}
@@ -566,7 +538,7 @@ Public Class M_Trans
     ''' Calls M_Trans_GetData_Detail for one book in the session company and year.
     ''' </summary>
     Public Shared Function GetDetailDataTable(ByVal BVNO As Integer) As DataTable
-        Dim SqlPrams() As SqlParameter = {New SqlParameter("@CompId", CommonDAL.Get_gCompId), New SqlParameter("@YearId", CommonDAL.Get_gYearId), New SqlParameter("@BVNO", CInt(BVNO))}
+        Dim SqlPrams() As SqlParameter = {New SqlParameter("@CompId", CommonDAL.Get_gCompId), New SqlParameter("@YearId", CommonDAL.Get_gYearId), New SqlParameter("@BVNO", BVNO)}
         Dim DT As DataTable
         DT = SqlHelper.ExecuteDataset(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "M_Trans_GetData_Detail", SqlPrams).Tables(0)
         Return DT
@@ -1092,9 +1064,7 @@ Public Class M_Trans
                                            RetVal}
 
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "M_GSTR2_MERGE", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
 
     Public Shared Function GET_GSTR1_EXCEL(ByVal CompId As Integer, ByVal FROMDATE As String, ByVal TODATE As String, ByVal hsnwise As Integer) As DataSet
@@ -1248,8 +1218,6 @@ Public Class M_Trans
         Dim SqlPrams As SqlParameter() = {New SqlParameter("@Dt_Detail", objPro._Dt_Detail), New SqlParameter("@CompId", CommonDAL.Get_gCompId), RetVal}
 
         SqlHelper.ExecuteNonQuery(DAL.SqlHelper.GetConnection, CommandType.StoredProcedure, "Update_ModifyRegister", SqlPrams)
-        Dim holdMaxSr_No As Int64 = Convert.ToInt64(RetVal.Value)
-
-        Return holdMaxSr_No
+        Return Convert.ToInt64(RetVal.Value)
     End Function
 End Class
