@@ -4,7 +4,7 @@ Imports DAL
 Imports Model
 Public Class Acc_Ledger_Master
     Public Function Insert(ByVal objPro As Model.Acc_Ledger_Master_Model) As Int64
-        Dim _RetVal As New SqlParameter("@RetVal", CObj(0))
+        Dim _RetVal As New SqlParameter("@RetVal", 0)
         _RetVal.Direction = ParameterDirection.InputOutput
         Dim arr As SqlParameter() = New SqlParameter(50) {}
 
@@ -65,7 +65,7 @@ Public Class Acc_Ledger_Master
     End Function
 
     Public Function MultyLedgerInsert(ByVal objPro As Model.Acc_Ledger_Master_Model) As Int64
-        Dim _RetVal As New SqlParameter("@RetVal", CObj(0))
+        Dim _RetVal As New SqlParameter("@RetVal", 0)
         _RetVal.Direction = ParameterDirection.InputOutput
         Dim arr As SqlParameter() = New SqlParameter(4) {}
         arr(0) = New SqlParameter("@Account_Type", objPro.Account_Type)
@@ -79,7 +79,7 @@ Public Class Acc_Ledger_Master
     End Function
 
     Public Function Update(ByVal objPro As Model.Acc_Ledger_Master_Model) As Int64
-        Dim _RetVal As New SqlParameter("@RetVal", CObj(0))
+        Dim _RetVal As New SqlParameter("@RetVal", 0)
         _RetVal.Direction = ParameterDirection.InputOutput
         Dim arr As SqlParameter() = New SqlParameter(52) {}
 
@@ -144,7 +144,7 @@ Public Class Acc_Ledger_Master
     End Function
 
     Public Function UpdateOpening(ByVal objPro As Model.Acc_Ledger_Master_Model) As Int64
-        Dim _RetVal As New SqlParameter("@RetVal", CObj(0))
+        Dim _RetVal As New SqlParameter("@RetVal", 0)
         _RetVal.Direction = ParameterDirection.InputOutput
         Dim arr As SqlParameter() = New SqlParameter(8) {}
         arr(0) = New SqlParameter("@Account_id", objPro.Account_id)
@@ -162,7 +162,7 @@ Public Class Acc_Ledger_Master
         Return _Account_id
     End Function
     Public Shared Function ACC_USEIN_OTHER_COMPANY(ByVal _Account_id As Integer) As Integer
-        Dim _RetVal As New SqlParameter("@RetVal", CObj(0))
+        Dim _RetVal As New SqlParameter("@RetVal", 0)
         _RetVal.Direction = ParameterDirection.InputOutput
         Dim arr As SqlParameter() = New SqlParameter(2) {}
         arr(0) = New SqlParameter("@Account_id", _Account_id)
@@ -172,7 +172,7 @@ Public Class Acc_Ledger_Master
         Return Convert.ToInt32(_RetVal.Value)
     End Function
     Public Shared Function Delete(ByVal _Account_id As Integer) As Integer
-        Dim _RetVal As New SqlParameter("@RetVal", CObj(0))
+        Dim _RetVal As New SqlParameter("@RetVal", 0)
         _RetVal.Direction = ParameterDirection.InputOutput
         Dim arr As SqlParameter() = New SqlParameter(1) {}
         arr(0) = New SqlParameter("@Account_id", _Account_id)
@@ -181,7 +181,7 @@ Public Class Acc_Ledger_Master
         Return Convert.ToInt32(_RetVal.Value)
     End Function
     Public Shared Function Acc_Ledger_Master_MERGE(ByVal _Account_id As Integer, ByVal _WithAccount_id As Integer) As Integer
-        Dim _RetVal As New SqlParameter("@RetVal", CObj(0))
+        Dim _RetVal As New SqlParameter("@RetVal", 0)
         _RetVal.Direction = ParameterDirection.InputOutput
         Dim arr As SqlParameter() = New SqlParameter(4) {}
         arr(0) = New SqlParameter("@Account_id", _Account_id)
