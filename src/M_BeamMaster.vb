@@ -92,7 +92,6 @@ Public Class M_BeamMaster
         End If
         Dim objParam As SqlParameter() = New SqlParameter() {New SqlParameter("@SearchParam", SearchParam)}
 
-        Dim i As Integer = CInt(SqlHelper.ExecuteScalar(SqlHelper.GetConnection(), CommandType.StoredProcedure, "Get_M_BeamMaster_BeamNo", objParam))
-        Return i
+        Return CInt(SqlHelper.ExecuteScalar(SqlHelper.GetConnection(), CommandType.StoredProcedure, "Get_M_BeamMaster_BeamNo", objParam))
     End Function
 End Class

@@ -136,23 +136,15 @@ Public Class M_User
     ''' its procedure is not yet found through the master connection.
     ''' </summary>
     Public Function DatabaseAttached(ByVal Attach_Detach As String, ByVal Backup As String) As Boolean
-        Dim i As Integer
-
         'CHECK PROCEDURE IF EXITS OR NOT
         Dim dt As DataTable = ExecuteDataset(GetMasterConnection, CommandType.Text, "SELECT 1 FROM sys.procedures WHERE object_id = OBJECT_ID(N'dbo.Database_Dettach_Attach')").Tables(0)
         If dt.Rows.Count = 0 Then
-            Dim RetVal As New SqlClient.SqlParameter("@RetVal", 0)
-            RetVal.Direction = ParameterDirection.InputOutput
             ExecuteNonQuery(True, GetMasterConnection, CommandType.Text, Attach_Detach, New SqlClient.SqlParameter() {})
-            i = Convert.ToInt32(RetVal.Value)
         End If
 
         dt = ExecuteDataset(GetMasterConnection, CommandType.Text, "SELECT 1 FROM sys.procedures WHERE object_id = OBJECT_ID(N'dbo.DBBackUpAuto')").Tables(0)
         If dt.Rows.Count = 0 Then
-            Dim RetVal As New SqlClient.SqlParameter("@RetVal", 0)
-            RetVal.Direction = ParameterDirection.InputOutput
             ExecuteNonQuery(True, GetMasterConnection, CommandType.Text, Backup, New SqlClient.SqlParameter() {})
-            i = Convert.ToInt32(RetVal.Value)
         End If
 
         ' This call comes after both checks, so the procedure exists by the time it runs. The
@@ -161,14 +153,12 @@ Public Class M_User
     End Function
 
     Public Shared Function DBBackup() As Integer
-        Dim i As Integer
         Dim RetVal As New SqlClient.SqlParameter("@RetVal", 0)
         RetVal.Direction = ParameterDirection.InputOutput
         ' The backup status comes back through @RetVal. If the procedure leaves it unchanged,
         ' 0 is returned.
         ExecuteNonQuery(True, GetConnection, CommandType.StoredProcedure, "DBBackUpAuto", New SqlClient.SqlParameter() {RetVal})
-        i = Convert.ToInt32(RetVal.Value)
-        Return i
+        Return Convert.ToInt32(RetVal.Value)
     End Function
 #End Region
 

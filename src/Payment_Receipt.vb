@@ -154,8 +154,7 @@ Public Class Payment_Receipt
         End If
         Dim objParam As SqlParameter() = New SqlParameter() {New SqlParameter("@SearchParam", SearchParam)}
 
-        Dim i As Integer = CInt(SqlHelper.ExecuteScalar(SqlHelper.GetConnection(), CommandType.StoredProcedure, "Get_M_Ledger_VoucherNo", objParam))
-        Return i
+        Return CInt(SqlHelper.ExecuteScalar(SqlHelper.GetConnection(), CommandType.StoredProcedure, "Get_M_Ledger_VoucherNo", objParam))
     End Function
     Public Shared Function GetChequeNo(ByVal SearchParam As String) As DataTable
         Try
